@@ -150,7 +150,7 @@ Module mIFCFunctions
                     ' comes back closed.
                     GeomKern_PointListList.Add(Get_IfcRectangleProfileDef_Points(IfcObjectRepresentationExtruded.SweptArea, tIFCElement))
                 ElseIf TypeOf IfcObjectRepresentationExtruded.SweptArea Is Xbim.Ifc4.Interfaces.IIfcArbitraryProfileDefWithVoids Then
-                    GeomKern_PointListList = Get_IfcArbitraryProfileDefWithVoids_Points(IfcObjectRepresentationExtruded.SweptArea)
+                    GeomKern_PointListList.Add(Get_IfcArbitraryProfileDefWithVoids_Points(IfcObjectRepresentationExtruded.SweptArea).Points)
                 ElseIf TypeOf IfcObjectRepresentationExtruded.SweptArea Is Xbim.Ifc4.Interfaces.IIfcEllipseProfileDef Then
                 Else
                     Debug.Print(IfcObjectRepresentationitem.GetType.ToString)
@@ -162,7 +162,7 @@ Module mIFCFunctions
                 ' A bounding box in the first representation is replaced by the first item of the
                 ' second representation, which must therefore exist.
                 IfcObjectrepresentExtruded = tIFCElement.Representation.Representations(1).Items(0)
-                GeomKern_PointListList = GetPointsFromIIfcBoundingBox(IfcObjectrepresentExtruded)
+                GeomKern_PointListList.Add(GetPointsFromIIfcBoundingBox(IfcObjectrepresentExtruded).Points)
             ElseIf TypeOf IfcObjectRepresentationitem Is Xbim.Ifc4.Interfaces.IIfcMappedItem Then
                 Dim RepresentitemMapItem As Xbim.Ifc4.Interfaces.IIfcMappedItem = CType(IfcObjectRepresentationitem, Xbim.Ifc4.Interfaces.IIfcMappedItem)
                 ' The mapped item is read through its mapping source; the points stay in the frame
@@ -1334,6 +1334,27 @@ Module mIFCFunctions
 
         Return InternalCoordList
 
+    End Function
+
+    ''' <summary>
+    ''' Returns the four plan corners of a bounding box, counter-clockwise from its Corner, with Z 0.
+    ''' Corner (1,2), XDim 3 and YDim 4 give (1,2), (4,2), (4,6), (1,6). Any other item gives no
+    ''' points.
+    ''' </summary>
+    Function GetPointsFromIIfcBoundingBox(BoundingBoxItem As Xbim.Ifc4.Interfaces.IIfcRepresentationItem) As TORTERIO.GeomKernel.TORTERIOPolygon
+        Dim Polygon_Box As New TORTERIO.GeomKernel.TORTERIOPolygon
+        If TypeOf BoundingBoxItem Is Xbim.Ifc4.Interfaces.IIfcBoundingBox Then
+            Dim tBox As Xbim.Ifc4.Interfaces.IIfcBoundingBox = CType(BoundingBoxItem, Xbim.Ifc4.Interfaces.IIfcBoundingBox)
+            Dim Px As Double = tBox.Corner.X
+            Dim Py As Double = tBox.Corner.Y
+            Polygon_Box.Points.Add(New TORTERIO.GeomKernel.TORTERIOPoint(Px, Py, 0))
+            Polygon_Box.Points.Add(New TORTERIO.GeomKernel.TORTERIOPoint(Px + tBox.XDim.Value, Py, 0))
+            Polygon_Box.Points.Add(New TORTERIO.GeomKernel.TORTERIOPoint(Px + tBox.XDim.Value, Py + tBox.YDim.Value, 0))
+            Polygon_Box.Points.Add(New TORTERIO.GeomKernel.TORTERIOPoint(Px, Py + tBox.YDim.Value, 0))
+        Else
+            Debug.Print(BoundingBoxItem.GetType.ToString)
+        End If
+        Return Polygon_Box
     End Function
 
     ''' <summary>

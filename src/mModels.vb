@@ -278,7 +278,7 @@ Public Class IFCDoor
             ' The door must have a local placement with a parent placement, because the TryCast
             ' result is used without a check.
             Dim myPlacementwrtContainer As IIfcProduct = TryCast(tDoor.ObjectPlacement, IIfcLocalPlacement).PlacementRelTo.PlacesObject(0)
-            If myPlacementwrtContainer IsNot Nothing AndAlso myPlacementwrtContainer.GetType() Is GetType(IIfcOpeningElement) Then
+            If myPlacementwrtContainer IsNot Nothing AndAlso TypeOf myPlacementwrtContainer Is IIfcOpeningElement Then
                 monDoorPoints = mIFCFunctions.Get_Points_From_NonSpace(Graph, myPlacementwrtContainer, Floor)
 
             Else

@@ -1,0 +1,89 @@
+Imports TORTERIO.GeomKernel
+Imports Xbim.Common
+Imports Xbim.Ifc2x3.GeometricConstraintResource
+Imports Xbim.Ifc4.GeometricModelResource
+Imports Xbim.Ifc4.GeometryResource
+Imports Xbim.Ifc4.Interfaces
+Imports Xbim.Ifc4.MeasureResource
+Imports Xbim.Ifc4.ProfileResource
+Imports Xbim.Ifc4.RepresentationResource
+Imports Xbim.Ifc4.ProductExtension
+Imports Xunit
+
+''' <summary>
+''' Builds the parts of small models with the xBIM stand-in, and compares outlines.
+''' </summary>
+Module ModelBuilder
+
+    Function Point(model As IModel, x As Double, y As Double, Optional z As Double = Double.NaN) As IfcCartesianPoint
+        Dim p As New IfcCartesianPoint(model)
+        p.Coordinates.Add(New IfcLengthMeasure(x))
+        p.Coordinates.Add(New IfcLengthMeasure(y))
+        If Not Double.IsNaN(z) Then p.Coordinates.Add(New IfcLengthMeasure(z))
+        Return p
+    End Function
+
+    Function Direction(model As IModel, x As Double, y As Double, z As Double) As IfcDirection
+        Dim d As New IfcDirection(model)
+        For Each ratio As Double In {x, y, z}
+            d.DirectionRatios.Add(New IfcReal(ratio))
+        Next
+        Return d
+    End Function
+
+    Function Axes(model As IModel, x As Double, y As Double, z As Double, Optional refDirection As IfcDirection = Nothing) As IfcAxis2Placement3D
+        Return New IfcAxis2Placement3D(model) With {.Location = Point(model, x, y, z), .RefDirection = refDirection}
+    End Function
+
+    Function Placement(model As IModel, relTo As IIfcObjectPlacement, x As Double, y As Double, z As Double, Optional refDirection As IfcDirection = Nothing) As IfcLocalPlacement
+        Return New IfcLocalPlacement(model) With {.PlacementRelTo = relTo, .RelativePlacement = Axes(model, x, y, z, refDirection)}
+    End Function
+
+    Function Storey(model As IModel, placement As IfcLocalPlacement) As IfcBuildingStorey
+        Return New IfcBuildingStorey(model) With {.Name = New IfcLabel("Level 1"), .ObjectPlacement = placement}
+    End Function
+
+    ''' <summary>A product shape with one representation for each item, in order.</summary>
+    Function Shape(model As IModel, ParamArray items As IIfcRepresentationItem()) As IfcProductDefinitionShape
+        Dim productShape As New IfcProductDefinitionShape(model)
+        For Each item As IIfcRepresentationItem In items
+            Dim representation As New IfcShapeRepresentation(model)
+            representation.Items.Add(item)
+            productShape.Representations.Add(representation)
+        Next
+        Return productShape
+    End Function
+
+    ''' <summary>A 2D polyline through the x, y pairs.</summary>
+    Function Polyline(model As IModel, ParamArray xy As Double()) As IfcPolyline
+        Dim line As New IfcPolyline(model)
+        For i As Integer = 0 To xy.Length - 1 Step 2
+            line.Points.Add(Point(model, xy(i), xy(i + 1)))
+        Next
+        Return line
+    End Function
+
+    Function Extrusion(model As IModel, profile As IIfcProfileDef, position As IfcAxis2Placement3D, depth As Double) As IfcExtrudedAreaSolid
+        Return New IfcExtrudedAreaSolid(model) With {.SweptArea = profile, .Position = position, .Depth = New IfcPositiveLengthMeasure(depth)}
+    End Function
+
+    Function Rectangle(model As IModel, x As Double, y As Double, xDim As Double, yDim As Double) As IfcRectangleProfileDef
+        Return New IfcRectangleProfileDef(model) With {.Position = New IfcAxis2Placement2D(model) With {.Location = Point(model, x, y)},
+                                                       .XDim = New IfcPositiveLengthMeasure(xDim), .YDim = New IfcPositiveLengthMeasure(yDim)}
+    End Function
+
+    Function Box(model As IModel, x As Double, y As Double, z As Double, xDim As Double, yDim As Double, zDim As Double) As IfcBoundingBox
+        Return New IfcBoundingBox(model) With {.Corner = Point(model, x, y, z), .XDim = New IfcPositiveLengthMeasure(xDim),
+                                               .YDim = New IfcPositiveLengthMeasure(yDim), .ZDim = New IfcPositiveLengthMeasure(zDim)}
+    End Function
+
+    ''' <summary>Checks the outline against x, y pairs; every point must have Z 0.</summary>
+    Sub AssertOutline(points As TORTERIOPointList, ParamArray xy As Double())
+        Assert.Equal(xy.Length \ 2, points.Count)
+        For i As Integer = 0 To points.Count - 1
+            Assert.Equal(xy(2 * i), points(i).x, 9)
+            Assert.Equal(xy(2 * i + 1), points(i).y, 9)
+            Assert.Equal(0, points(i).z)
+        Next
+    End Sub
+End Module
