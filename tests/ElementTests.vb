@@ -1,0 +1,78 @@
+Imports Xbim.Ifc
+Imports Xbim.Ifc4
+Imports Xbim.Ifc4.Interfaces
+Imports Xbim.Ifc4.Kernel
+Imports Xbim.Ifc4.MeasureResource
+Imports Xbim.Ifc4.PropertyResource
+Imports Xbim.ModelGeometry.Scene
+Imports Xunit
+
+Public Class ElementTests
+
+    ''' <summary>
+    ''' A wall at (4, 1, 0) turned a quarter, in a storey at (0, 0, 3); its first representation is
+    ''' a bounding box, its second a 2 x 0.3 box.
+    ''' </summary>
+    Private Function Wall(model As IfcStore, storeyPlacement As IIfcObjectPlacement) As SharedBldgElements.IfcWall
+        Dim tWall As New SharedBldgElements.IfcWall(model) With {.Name = New IfcLabel("Wall"), .GlobalId = New IfcGloballyUniqueId("1wall"),
+            .ObjectPlacement = Placement(model, storeyPlacement, 4, 1, 0, Direction(model, 0, 1, 0)),
+            .Representation = Shape(model, Box(model, 0, 0, 0, 9, 9, 9), Box(model, 0, 0, 0, 2, 0.3, 3))}
+        Dim propertySet As New IfcPropertySet(model) With {.Name = New IfcLabel("Pset_WallCommon")}
+        propertySet.HasProperties.Add(New IfcPropertySingleValue(model) With {.Name = New IfcIdentifier("IsExternal"), .NominalValue = New IfcLabel("TRUE")})
+        Dim relation As New IfcRelDefinesByProperties(model) With {.RelatingPropertyDefinition = propertySet}
+        relation.RelatedObjects.Add(tWall)
+        Return tWall
+    End Function
+
+    <Fact>
+    Sub ElementGivesWorldPositionIdentifiersPropertiesAndLines()
+        Dim model As New IfcStore
+        Dim storey = ModelBuilder.Storey(model, Placement(model, Nothing, 0, 0, 3))
+        Dim tWall = Wall(model, storey.ObjectPlacement)
+        Dim graph As New TransformGraph(model)
+        Dim level As New IFCStorey(model, storey)
+        level.Elements.Add(New IFCElement(graph, tWall, storey, True))
+        level.Elements.Add(New IFCElement(graph, tWall, storey, False))
+
+        Dim result As IFCElement = level.Elements(0)
+        Assert.Equal({4.0, 1.0, 3.0}, {result.Position.x, result.Position.y, result.Position.z})
+        Assert.Equal("Level 1", result.Storey)
+        Assert.Equal("1wall", result.GlobalID)
+        Assert.Equal("1wall", result.IFCID)
+        Assert.Equal(GetType(SharedBldgElements.IfcWall), result.IFCType)
+        Assert.Equal({"IsExternal=TRUE"}, result.Properties.Select(Function(p) p.Name & "=" & p.Value))
+        ' One line for each representation, each the second box turned a quarter and moved.
+        Assert.Equal(2, result.Lines.Count)
+        For Each line In result.Lines
+            AssertOutline(line, 4, 1, 4, 3, 3.7, 3, 3.7, 1)
+        Next
+        Assert.Empty(level.Elements(1).Lines)
+    End Sub
+
+    <Fact>
+    Sub PositionIsTheFirstPlacementThatReferencesTheElement()
+        Dim model As New IfcStore
+        Dim storey = ModelBuilder.Storey(model, Placement(model, Nothing, 0, 0, 3))
+        Dim tWall = Wall(model, storey.ObjectPlacement)
+        Placement(model, tWall.ObjectPlacement, 1, 0, 0)
+        Dim result As New IFCElement(New TransformGraph(model), tWall, storey, False)
+        ' (1,0,0) turned a quarter is (0,1,0), + (4,1,3).
+        Assert.Equal(4, result.Position.x, 12)
+        Assert.Equal(2, result.Position.y, 12)
+        Assert.Equal(3, result.Position.z, 12)
+    End Sub
+
+    <Fact>
+    Sub ElementWithoutParentPlacementIsLeftUnset()
+        Dim model As New IfcStore
+        Dim storey = ModelBuilder.Storey(model, Placement(model, Nothing, 0, 0, 3))
+        Dim result As New IFCElement(New TransformGraph(model), Wall(model, Nothing), storey, True)
+        Assert.Null(result.Position)
+        Assert.Null(result.Storey)
+        Assert.Null(result.GlobalID)
+        Assert.Null(result.IFCType)
+        Assert.Empty(result.Properties)
+        Assert.Empty(result.Lines)
+    End Sub
+
+End Class
