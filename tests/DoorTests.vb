@@ -1,9 +1,7 @@
 Imports Xbim.Ifc
 Imports Xbim.Ifc4
 Imports Xbim.Ifc4.GeometryResource
-Imports Xbim.Ifc4.Kernel
 Imports Xbim.Ifc4.MeasureResource
-Imports Xbim.Ifc4.PropertyResource
 Imports Xbim.Ifc4.QuantityResource
 Imports Xbim.ModelGeometry.Scene
 Imports Xunit
@@ -23,10 +21,7 @@ Public Class DoorTests
         Dim tDoor = Door(model, storey.ObjectPlacement, Direction(model, 0, 1, 0))
         tDoor.OverallHeight = New IfcPositiveLengthMeasure(2.1)
         tDoor.OverallWidth = New IfcPositiveLengthMeasure(1)
-        Dim propertySet As New IfcPropertySet(model) With {.Name = New IfcLabel("Pset_DoorCommon")}
-        propertySet.HasProperties.Add(New IfcPropertySingleValue(model) With {.Name = New IfcIdentifier("FireRating"), .NominalValue = New IfcLabel("EI30")})
-        Dim relation As New IfcRelDefinesByProperties(model) With {.RelatingPropertyDefinition = propertySet}
-        relation.RelatedObjects.Add(tDoor)
+        Define(model, tDoor, PropertySet(model, "Pset_DoorCommon", SingleValue(model, "FireRating", New IfcLabel("EI30"))))
 
         Dim result As New IFCDoor(New TransformGraph(model), tDoor, storey, New Xbim3DModelContext(model))
 
@@ -66,8 +61,7 @@ Public Class DoorTests
             .Representation = Shape(model, Extrusion(model, Rectangle(model, 0.5, 0, 1, 0.5), Axes(model, 0, 0, 0), 2.1))}
         Dim quantities As New ProductExtension.IfcElementQuantity(model) With {.Name = New IfcLabel("Qto_OpeningElementBaseQuantities")}
         quantities.Quantities.Add(New IfcQuantityLength(model) With {.Name = New IfcLabel("Depth"), .LengthValue = New IfcLengthMeasure(0.3)})
-        Dim relation As New IfcRelDefinesByProperties(model) With {.RelatingPropertyDefinition = quantities}
-        relation.RelatedObjects.Add(opening)
+        Define(model, opening, quantities)
 
         Dim result As New IFCDoor(New TransformGraph(model), Door(model, opening.ObjectPlacement), storey, Nothing)
 

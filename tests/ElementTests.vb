@@ -1,9 +1,7 @@
 Imports Xbim.Ifc
 Imports Xbim.Ifc4
 Imports Xbim.Ifc4.Interfaces
-Imports Xbim.Ifc4.Kernel
 Imports Xbim.Ifc4.MeasureResource
-Imports Xbim.Ifc4.PropertyResource
 Imports Xbim.ModelGeometry.Scene
 Imports Xunit
 
@@ -17,10 +15,7 @@ Public Class ElementTests
         Dim tWall As New SharedBldgElements.IfcWall(model) With {.Name = New IfcLabel("Wall"), .GlobalId = New IfcGloballyUniqueId("1wall"),
             .ObjectPlacement = Placement(model, storeyPlacement, 4, 1, 0, Direction(model, 0, 1, 0)),
             .Representation = Shape(model, Box(model, 0, 0, 0, 9, 9, 9), Box(model, 0, 0, 0, 2, 0.3, 3))}
-        Dim propertySet As New IfcPropertySet(model) With {.Name = New IfcLabel("Pset_WallCommon")}
-        propertySet.HasProperties.Add(New IfcPropertySingleValue(model) With {.Name = New IfcIdentifier("IsExternal"), .NominalValue = New IfcLabel("TRUE")})
-        Dim relation As New IfcRelDefinesByProperties(model) With {.RelatingPropertyDefinition = propertySet}
-        relation.RelatedObjects.Add(tWall)
+        Define(model, tWall, PropertySet(model, "Pset_WallCommon", SingleValue(model, "IsExternal", New IfcLabel("TRUE"))))
         Return tWall
     End Function
 

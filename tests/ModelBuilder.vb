@@ -1,17 +1,17 @@
-Imports TORTERIO.GeomKernel
 Imports Xbim.Common
 Imports Xbim.Ifc2x3.GeometricConstraintResource
 Imports Xbim.Ifc4.GeometricModelResource
 Imports Xbim.Ifc4.GeometryResource
 Imports Xbim.Ifc4.Interfaces
+Imports Xbim.Ifc4.Kernel
 Imports Xbim.Ifc4.MeasureResource
 Imports Xbim.Ifc4.ProfileResource
+Imports Xbim.Ifc4.PropertyResource
 Imports Xbim.Ifc4.RepresentationResource
 Imports Xbim.Ifc4.ProductExtension
-Imports Xunit
 
 ''' <summary>
-''' Builds the parts of small models with the xBIM stand-in, and compares outlines.
+''' Builds the parts of small models with the xBIM stand-in; the tests and the example share it.
 ''' </summary>
 Module ModelBuilder
 
@@ -77,13 +77,21 @@ Module ModelBuilder
                                                .YDim = New IfcPositiveLengthMeasure(yDim), .ZDim = New IfcPositiveLengthMeasure(zDim)}
     End Function
 
-    ''' <summary>Checks the outline against x, y pairs; every point must have Z 0.</summary>
-    Sub AssertOutline(points As TORTERIOPointList, ParamArray xy As Double())
-        Assert.Equal(xy.Length \ 2, points.Count)
-        For i As Integer = 0 To points.Count - 1
-            Assert.Equal(xy(2 * i), points(i).x, 9)
-            Assert.Equal(xy(2 * i + 1), points(i).y, 9)
-            Assert.Equal(0, points(i).z)
+    Function SingleValue(model As IModel, name As String, value As IIfcValue) As IfcPropertySingleValue
+        Return New IfcPropertySingleValue(model) With {.Name = New IfcIdentifier(name), .NominalValue = value}
+    End Function
+
+    Function PropertySet(model As IModel, name As String, ParamArray properties As IIfcProperty()) As IfcPropertySet
+        Dim result As New IfcPropertySet(model) With {.Name = New IfcLabel(name)}
+        For Each item As IIfcProperty In properties
+            result.HasProperties.Add(item)
         Next
+        Return result
+    End Function
+
+    ''' <summary>Relates the property or quantity set to the object.</summary>
+    Sub Define(model As IModel, target As IIfcObject, definition As IfcPropertySetDefinition)
+        Dim relation As New IfcRelDefinesByProperties(model) With {.RelatingPropertyDefinition = definition}
+        relation.RelatedObjects.Add(target)
     End Sub
 End Module

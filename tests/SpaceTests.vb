@@ -2,7 +2,6 @@ Imports Xbim.Ifc
 Imports Xbim.Ifc4
 Imports Xbim.Ifc4.MeasureResource
 Imports Xbim.Ifc4.GeometricModelResource
-Imports Xbim.Ifc4.Kernel
 Imports Xbim.Ifc4.ProfileResource
 Imports Xbim.Ifc4.PropertyResource
 Imports Xbim.Ifc4.QuantityResource
@@ -98,13 +97,11 @@ Public Class SpaceTests
     <Fact>
     Sub PropertySetsGiveEveryKindOfPropertyAndQuantitySetsNothing()
         Dim model As New IfcStore
-        Dim propertySet As New IfcPropertySet(model) With {.Name = New IfcLabel("Pset_Test")}
-        propertySet.HasProperties.Add(New IfcPropertySingleValue(model) With {.Name = New IfcIdentifier("FireRating"), .NominalValue = New IfcLabel("EI30")})
         Dim material As New IfcPropertyEnumeratedValue(model) With {.Name = New IfcIdentifier("Material")}
         material.EnumerationValues.Add(New IfcLabel("Steel"))
         material.EnumerationValues.Add(New IfcLabel("Wood"))
-        propertySet.HasProperties.Add(material)
-        propertySet.HasProperties.Add(New IfcPropertyListValue(model) With {.Name = New IfcIdentifier("Sizes")})
+        Dim propertySet = ModelBuilder.PropertySet(model, "Pset_Test", SingleValue(model, "FireRating", New IfcLabel("EI30")), material,
+                                                   New IfcPropertyListValue(model) With {.Name = New IfcIdentifier("Sizes")})
         Dim quantities As New ProductExtension.IfcElementQuantity(model) With {.Name = New IfcLabel("Qto_Test")}
         quantities.Quantities.Add(New IfcQuantityLength(model) With {.Name = New IfcLabel("Height"), .LengthValue = New IfcLengthMeasure(2.5)})
 
@@ -112,10 +109,8 @@ Public Class SpaceTests
         Dim storey = ModelBuilder.Storey(model, Placement(model, Nothing, 0, 0, 0))
         Dim space As New ProductExtension.IfcSpace(model) With {.Name = New IfcLabel("R3"),
             .ObjectPlacement = Placement(model, storey.ObjectPlacement, 0, 0, 0), .Representation = Shape(model, Extrusion(model, profile, Axes(model, 0, 0, 0), 3))}
-        For Each definition In New IfcPropertySetDefinition() {propertySet, quantities}
-            Dim relation As New IfcRelDefinesByProperties(model) With {.RelatingPropertyDefinition = definition}
-            relation.RelatedObjects.Add(space)
-        Next
+        Define(model, space, propertySet)
+        Define(model, space, quantities)
 
         Dim result = New IFCSpace(space, New TransformGraph(model), space, storey)
 
