@@ -4,7 +4,6 @@ Imports Xbim.Ifc
 Imports Xbim.Ifc4
 Imports Xbim.Ifc4.MeasureResource
 Imports Xbim.Ifc4.ProfileResource
-Imports Xbim.Ifc4.QuantityResource
 Imports Xbim.ModelGeometry.Scene
 
 ''' <summary>
@@ -37,8 +36,7 @@ Module Program
         Dim opening As New Xbim.Ifc2x3.ProductExtension.IfcOpeningElement(model) With {
             .ObjectPlacement = Placement(model, wall.ObjectPlacement, 2, 0, 0),
             .Representation = Shape(model, Extrusion(model, Rectangle(model, 0.5, 0, 1, 0.3), Axes(model, 0, 0, 0), 2.1))}
-        Dim openingQuantities As New ProductExtension.IfcElementQuantity(model) With {.Name = New IfcLabel("Qto_OpeningElementBaseQuantities")}
-        openingQuantities.Quantities.Add(New IfcQuantityLength(model) With {.Name = New IfcLabel("Depth"), .LengthValue = New IfcLengthMeasure(0.3)})
+        Dim openingQuantities = LengthQuantity(model, "Qto_OpeningElementBaseQuantities", "Depth", 0.3)
         Define(model, opening, openingQuantities)
         Dim backDoor As New SharedBldgElements.IfcDoor(model) With {.Name = New IfcLabel("D1"), .GlobalId = New IfcGloballyUniqueId("0door1"),
             .OverallHeight = New IfcPositiveLengthMeasure(2.1), .OverallWidth = New IfcPositiveLengthMeasure(1),

@@ -2,7 +2,6 @@ Imports Xbim.Ifc
 Imports Xbim.Ifc4
 Imports Xbim.Ifc4.GeometryResource
 Imports Xbim.Ifc4.MeasureResource
-Imports Xbim.Ifc4.QuantityResource
 Imports Xbim.ModelGeometry.Scene
 Imports Xunit
 
@@ -59,8 +58,7 @@ Public Class DoorTests
         Dim opening As New Xbim.Ifc2x3.ProductExtension.IfcOpeningElement(model) With {
             .ObjectPlacement = Placement(model, storey.ObjectPlacement, 3, 0, 0),
             .Representation = Shape(model, Extrusion(model, Rectangle(model, 0.5, 0, 1, 0.5), Axes(model, 0, 0, 0), 2.1))}
-        Dim quantities As New ProductExtension.IfcElementQuantity(model) With {.Name = New IfcLabel("Qto_OpeningElementBaseQuantities")}
-        quantities.Quantities.Add(New IfcQuantityLength(model) With {.Name = New IfcLabel("Depth"), .LengthValue = New IfcLengthMeasure(0.3)})
+        Dim quantities = LengthQuantity(model, "Qto_OpeningElementBaseQuantities", "Depth", 0.3)
         Define(model, opening, quantities)
 
         Dim result As New IFCDoor(New TransformGraph(model), Door(model, opening.ObjectPlacement), storey, Nothing)

@@ -7,6 +7,7 @@ Imports Xbim.Ifc4.Kernel
 Imports Xbim.Ifc4.MeasureResource
 Imports Xbim.Ifc4.ProfileResource
 Imports Xbim.Ifc4.PropertyResource
+Imports Xbim.Ifc4.QuantityResource
 Imports Xbim.Ifc4.RepresentationResource
 Imports Xbim.Ifc4.ProductExtension
 
@@ -86,6 +87,13 @@ Module ModelBuilder
         For Each item As IIfcProperty In properties
             result.HasProperties.Add(item)
         Next
+        Return result
+    End Function
+
+    ''' <summary>A quantity set holding one length.</summary>
+    Function LengthQuantity(model As IModel, setName As String, name As String, length As Double) As IfcElementQuantity
+        Dim result As New IfcElementQuantity(model) With {.Name = New IfcLabel(setName)}
+        result.Quantities.Add(New IfcQuantityLength(model) With {.Name = New IfcLabel(name), .LengthValue = New IfcLengthMeasure(length)})
         Return result
     End Function
 

@@ -4,7 +4,6 @@ Imports Xbim.Ifc4.MeasureResource
 Imports Xbim.Ifc4.GeometricModelResource
 Imports Xbim.Ifc4.ProfileResource
 Imports Xbim.Ifc4.PropertyResource
-Imports Xbim.Ifc4.QuantityResource
 Imports Xbim.Ifc4.TopologyResource
 Imports Xbim.ModelGeometry.Scene
 Imports Xunit
@@ -102,8 +101,7 @@ Public Class SpaceTests
         material.EnumerationValues.Add(New IfcLabel("Wood"))
         Dim propertySet = ModelBuilder.PropertySet(model, "Pset_Test", SingleValue(model, "FireRating", New IfcLabel("EI30")), material,
                                                    New IfcPropertyListValue(model) With {.Name = New IfcIdentifier("Sizes")})
-        Dim quantities As New ProductExtension.IfcElementQuantity(model) With {.Name = New IfcLabel("Qto_Test")}
-        quantities.Quantities.Add(New IfcQuantityLength(model) With {.Name = New IfcLabel("Height"), .LengthValue = New IfcLengthMeasure(2.5)})
+        Dim quantities = LengthQuantity(model, "Qto_Test", "Height", 2.5)
 
         Dim profile As New IfcArbitraryClosedProfileDef(model) With {.OuterCurve = Polyline(model, 0, 0, 1, 0, 1, 1)}
         Dim storey = ModelBuilder.Storey(model, Placement(model, Nothing, 0, 0, 0))

@@ -1,5 +1,6 @@
 ' Stand-in for the xBIM toolkit (Xbim.Ifc4.MeasureResource), which no registry here serves: the
-' value types of IFC4 that TORTERIO.IFC2 reads. ToString gives the value.
+' value types of IFC4 that TORTERIO.IFC2 reads. ToString gives the value; those that serve as
+' property values implement IIfcValue.
 Imports Xbim.Ifc4.Interfaces
 
 Namespace Xbim.Ifc4.MeasureResource
@@ -24,25 +25,6 @@ Namespace Xbim.Ifc4.MeasureResource
         Public Shared Widening Operator CType(label As IfcLabel) As String
             Return label.Value
         End Operator
-    End Structure
-
-    Public Structure IfcText
-        Implements IIfcValue
-        Public ReadOnly Property Value As String
-
-        Public Sub New(value As String)
-            _Value = value
-        End Sub
-
-        Private ReadOnly Property BoxedValue As Object Implements IIfcValue.Value
-            Get
-                Return Value
-            End Get
-        End Property
-
-        Public Overrides Function ToString() As String
-            Return Value
-        End Function
     End Structure
 
     Public Structure IfcIdentifier
@@ -113,18 +95,11 @@ Namespace Xbim.Ifc4.MeasureResource
     End Structure
 
     Public Structure IfcReal
-        Implements IIfcValue
         Public ReadOnly Property Value As Double
 
         Public Sub New(value As Double)
             _Value = value
         End Sub
-
-        Private ReadOnly Property BoxedValue As Object Implements IIfcValue.Value
-            Get
-                Return Value
-            End Get
-        End Property
 
         Public Overrides Function ToString() As String
             Return Value.ToString()

@@ -11,11 +11,9 @@ Namespace Xbim.ModelGeometry.Scene
     ''' ObjectPlacement once that placement was added.
     ''' </summary>
     Public Class TransformGraph
-        Private ReadOnly _model As IModel
         Private ReadOnly _nodes As New Dictionary(Of IIfcObjectPlacement, TransformNode)
 
         Public Sub New(model As IModel)
-            _model = model
         End Sub
 
         ''' <summary>The node of the product's ObjectPlacement, or Nothing while it is not in the graph.</summary>
