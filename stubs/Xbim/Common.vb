@@ -105,7 +105,7 @@ Namespace Xbim.Common.Geometry
 
         Private ReadOnly Property Values As Double()
             Get
-                Return If(_values, RowsOf(New XbimVector3D(1, 0, 0), New XbimVector3D(0, 1, 0), New XbimVector3D(0, 0, 1), New XbimVector3D(0, 0, 0)))
+                Return If(_values, New XbimMatrix3D(New XbimVector3D(0, 0, 0))._values)
             End Get
         End Property
 
