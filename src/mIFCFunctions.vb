@@ -277,13 +277,14 @@ Module mIFCFunctions
 
         '--------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------- MATRIX TRAFO
         Dim CoordinationList As New TORTERIO.GeomKernel.TORTERIOPointList
-        ' A separate graph holding only this element is built, so the world matrix comes from the
-        ' element's own placement chain.
+        ' A separate graph holding only this element and the storey is built, so the world matrix
+        ' comes from the element's own placement chain. The point lists follow one another.
         Dim TGraph = New Xbim.ModelGeometry.Scene.TransformGraph(tIFCElement.Model)
         TGraph.AddProduct(tIFCElement)
+        TGraph.AddProduct(Floor)
         Dim tMatrix As Xbim.Common.Geometry.XbimMatrix3D = TGraph(tIFCElement).WorldMatrix()
         For Each OuterShell As TORTERIO.GeomKernel.TORTERIOPointList In GeomKern_PointListList
-            CoordinationList = Matrix_Transform_NonSpace_Points(OuterShell, tMatrix)
+            CoordinationList.AddRange(Matrik_Transform_NonSpace_Points(OuterShell, TGraph, tIFCElement, Floor))
         Next
 
         Return CoordinationList
@@ -337,12 +338,12 @@ Module mIFCFunctions
             ' XDim 0.9 and YDim 0.2 with RefDirection (0,1,0) reach the last case and swap to DimX
             ' 0.2, DimY 0.9; the first corner is then (Px-0.1, Py-0.45).
             If Not (ExtrudedAreaSolid.Position.RefDirection Is Nothing) AndAlso ExtrudedAreaSolid.Position.RefDirection.X < 0.0 Then
+                DimX = -DimX
+                DimY = DimY
+            ElseIf Not (ExtrudedAreaSolid.Position.RefDirection Is Nothing) AndAlso ExtrudedAreaSolid.Position.RefDirection.Y < 0.0 Then
                 Dim t As Double = DimX
                 DimX = -DimY
                 DimY = t
-            ElseIf Not (ExtrudedAreaSolid.Position.RefDirection Is Nothing) AndAlso ExtrudedAreaSolid.Position.RefDirection.Y < 0.0 Then
-                DimX = -DimX
-                DimY = DimY
             ElseIf Not (ExtrudedAreaSolid.Position.RefDirection Is Nothing) AndAlso ExtrudedAreaSolid.Position.RefDirection.X > 0.0 Then
             ElseIf Not (ExtrudedAreaSolid.Position.RefDirection Is Nothing) AndAlso ExtrudedAreaSolid.Position.RefDirection.Y > 0.0 Then
                 Dim t As Double = DimX
@@ -615,7 +616,7 @@ Module mIFCFunctions
         If Element.GetType.Equals(GetType(IIfcDoor)) Then
 
         End If
-        Dim tSpaceMatrix3D As Xbim.Common.Geometry.XbimMatrix3D = Xbim.Common.Geometry.XbimMatrix3D.Multiply(tBuildingStoreyMatrix3D, TransformPlacment)
+        Dim tSpaceMatrix3D As Xbim.Common.Geometry.XbimMatrix3D = tBuildingStoreyMatrix3D
 
         Dim IfcObjectRepresentationitem As Xbim.Ifc4.Interfaces.IIfcRepresentationItem
         IfcObjectRepresentationitem = Element.Representation.Representations(0).Items(0)
@@ -701,6 +702,7 @@ Module mIFCFunctions
             Else
                 Debug.Print("")
             End If
+            tSpaceMatrix3D = Xbim.Common.Geometry.XbimMatrix3D.Multiply(GeomKern_ShapeMatrix, tSpaceMatrix3D)
         Else
             ' Without an extruded solid, the element's ObjectPlacement must be an
             ' IIfcLocalPlacement with an IIfcAxis2Placement3D; the casts throw otherwise.
@@ -1128,11 +1130,11 @@ Module mIFCFunctions
                     loopZ_isOnlyOneZ = True
                     Exit For
                 End If
-                tPointList.Add(New TORTERIO.GeomKernel.TORTERIOPoint(-BoundPolyLoop.X, BoundPolyLoop.Y, BoundPolyLoop.Z))
+                tPointList.Add(New TORTERIO.GeomKernel.TORTERIOPoint(BoundPolyLoop.X, BoundPolyLoop.Y, BoundPolyLoop.Z))
 
             Next
             If Not loopZ_isOnlyOneZ Then
-                remove2DDuplicates(tPointList)
+                tPointList = remove2DDuplicates(tPointList)
                 tPointsList.Add(tPointList)
             End If
 
@@ -1194,14 +1196,19 @@ Module mIFCFunctions
     End Function
 
     ''' <summary>
-    ''' Only the InnerCurves are read. The points of all voids are appended one after another to
-    ''' Points, and ChildPolygons is created empty. The input must be the Xbim.Ifc4 class, not just
-    ''' the interface; the CType throws for any other implementation.
+    ''' The OuterCurve gives Points, and each of the InnerCurves a polygon in ChildPolygons. The input
+    ''' must be the Xbim.Ifc4 class, not just the interface; the CType throws for any other
+    ''' implementation.
     ''' </summary>
     Function Get_IfcArbitraryProfileDefWithVoids_Points(InsideOpening As Xbim.Ifc4.Interfaces.IIfcArbitraryProfileDefWithVoids)
         Dim tVoids = CType(InsideOpening, Xbim.Ifc4.ProfileResource.IfcArbitraryProfileDefWithVoids).InnerCurves
         Dim tPolygonLst As New TORTERIO.GeomKernel.TORTERIOPolygon
         If tPolygonLst.ChildPolygons Is Nothing Then tPolygonLst.ChildPolygons = New List(Of TORTERIO.GeomKernel.TORTERIOPolygon)
+        If TypeOf InsideOpening.OuterCurve Is Xbim.Ifc4.Interfaces.IIfcPolyline Then
+            tPolygonLst.Points = GetPointsFromIfcPolyLine(InsideOpening.OuterCurve).Points
+        ElseIf TypeOf InsideOpening.OuterCurve Is Xbim.Ifc4.Interfaces.IIfcCompositeCurve Then
+            tPolygonLst.Points = GetPointsFromCompositeCurve(InsideOpening.OuterCurve).Points
+        End If
         For Each AretCurve As Xbim.Ifc4.GeometryResource.IfcCurve In tVoids
 
             Dim Polygon As New TORTERIO.GeomKernel.TORTERIOPolygon
@@ -1218,9 +1225,7 @@ Module mIFCFunctions
                 Next
             End If
 
-            For Each Point In Polygon.Points
-                tPolygonLst.Points.Add(Point)
-            Next
+            tPolygonLst.ChildPolygons.Add(Polygon)
 
         Next
 

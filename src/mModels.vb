@@ -142,6 +142,7 @@ Public Class IFCElement
 
     Private Function getRelativeplacement(ByVal trelplacement As IIfcLocalPlacement) As TORTERIOPoint
         Dim temppos As TORTERIOPoint
+        If trelplacement Is Nothing Then Return Nothing
 
 
         With CType(trelplacement.RelativePlacement, IIfcPlacement).Location
@@ -154,7 +155,7 @@ Public Class IFCElement
             Dim ttempos As TORTERIOPoint = getRelativeplacement(CType(trelplacement.PlacementRelTo, IIfcLocalPlacement))
             temppos.x += ttempos.x
             temppos.y += ttempos.y
-            temppos = ttempos
+            temppos.z += ttempos.z
 
         Else
 
@@ -291,7 +292,7 @@ Public Class IFCDoor
                     Dim monMatrix As XbimMatrix3D = monGraph(tDoor).WorldMatrix()
                     Dim monRotation As Double = 0
 
-                    Dim test As IfcLocalPlacement = TryCast(tDoor.ObjectPlacement, IfcLocalPlacement)
+                    Dim test As IIfcLocalPlacement = TryCast(tDoor.ObjectPlacement, IIfcLocalPlacement)
                     If test IsNot Nothing Then
                         Dim t2 As IIfcAxis2Placement3D = TryCast(test.RelativePlacement, IIfcAxis2Placement3D)
                         If t2 IsNot Nothing Then

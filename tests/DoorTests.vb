@@ -13,11 +13,16 @@ Public Class DoorTests
             .ObjectPlacement = Placement(model, relTo, 5, 2, 0, refDirection), .Representation = Shape(model, Box(model, 0, 0, 0, 1, 0.2, 2.1))}
     End Function
 
-    <Fact>
-    Sub DoorWithContextIsTurnedRectangleOnBoxCentre()
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Sub DoorWithContextIsTurnedRectangleOnBoxCentre(ifc4Placement As Boolean)
         Dim model As New IfcStore
         Dim storey = ModelBuilder.Storey(model, Placement(model, Nothing, 0, 0, 0))
         Dim tDoor = Door(model, storey.ObjectPlacement, Direction(model, 0, 1, 0))
+        ' An IFC4 model's door has an IFC4 local placement, which turns it just the same.
+        If ifc4Placement Then tDoor.ObjectPlacement = New Xbim.Ifc4.GeometricConstraintResource.IfcLocalPlacement(model) With {
+            .PlacementRelTo = storey.ObjectPlacement, .RelativePlacement = CType(tDoor.ObjectPlacement, Interfaces.IIfcLocalPlacement).RelativePlacement}
         tDoor.OverallHeight = New IfcPositiveLengthMeasure(2.1)
         tDoor.OverallWidth = New IfcPositiveLengthMeasure(1)
         Define(model, tDoor, PropertySet(model, "Pset_DoorCommon", SingleValue(model, "FireRating", New IfcLabel("EI30"))))

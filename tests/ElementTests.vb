@@ -58,16 +58,16 @@ Public Class ElementTests
     End Sub
 
     <Fact>
-    Sub ElementWithoutParentPlacementIsLeftUnset()
+    Sub ElementWithoutParentPlacementStandsOnItsOwnPlacement()
         Dim model As New IfcStore
         Dim storey = ModelBuilder.Storey(model, Placement(model, Nothing, 0, 0, 3))
         Dim result As New IFCElement(New TransformGraph(model), Wall(model, Nothing), storey, True)
-        Assert.Null(result.Position)
-        Assert.Null(result.Storey)
-        Assert.Null(result.GlobalID)
-        Assert.Null(result.IFCType)
-        Assert.Empty(result.Properties)
-        Assert.Empty(result.Lines)
+        Assert.Equal({4.0, 1.0, 0.0}, {result.Position.x, result.Position.y, result.Position.z})
+        Assert.Equal("Level 1", result.Storey)
+        Assert.Equal("1wall", result.GlobalID)
+        Assert.Equal({"IsExternal=TRUE"}, result.Properties.Select(Function(p) p.Name & "=" & p.Value))
+        Assert.Equal(2, result.Lines.Count)
+        AssertOutline(result.Lines(0), 4, 1, 4, 3, 3.7, 3, 3.7, 1)
     End Sub
 
 End Class

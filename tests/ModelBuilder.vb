@@ -9,6 +9,7 @@ Imports Xbim.Ifc4.ProfileResource
 Imports Xbim.Ifc4.PropertyResource
 Imports Xbim.Ifc4.QuantityResource
 Imports Xbim.Ifc4.RepresentationResource
+Imports Xbim.Ifc4.TopologyResource
 Imports Xbim.Ifc4.ProductExtension
 
 ''' <summary>
@@ -62,6 +63,17 @@ Module ModelBuilder
             line.Points.Add(Point(model, xy(i), xy(i + 1)))
         Next
         Return line
+    End Function
+
+    ''' <summary>A face bounded by one loop through the x, y, z triples.</summary>
+    Function Face(model As IModel, ParamArray xyz As Double()) As IfcFace
+        Dim polyLoop As New IfcPolyLoop(model)
+        For i As Integer = 0 To xyz.Length - 1 Step 3
+            polyLoop.Polygon.Add(Point(model, xyz(i), xyz(i + 1), xyz(i + 2)))
+        Next
+        Dim result As New IfcFace(model)
+        result.Bounds.Add(New IfcFaceBound(model) With {.Bound = polyLoop})
+        Return result
     End Function
 
     Function Extrusion(model As IModel, profile As IIfcProfileDef, position As IfcAxis2Placement3D, depth As Double) As IfcExtrudedAreaSolid

@@ -62,16 +62,6 @@ Public Class SpaceTests
         AssertOutline(result.Coordinates.Points, 4, 0, 3, 0, 3, 1, 4, 0)
     End Sub
 
-    Private Function Face(model As IfcStore, ParamArray xyz As Double()) As IfcFace
-        Dim polyLoop As New IfcPolyLoop(model)
-        For i As Integer = 0 To xyz.Length - 1 Step 3
-            polyLoop.Polygon.Add(Point(model, xyz(i), xyz(i + 1), xyz(i + 2)))
-        Next
-        Dim result As New IfcFace(model)
-        result.Bounds.Add(New IfcFaceBound(model) With {.Bound = polyLoop})
-        Return result
-    End Function
-
     <Fact>
     Sub FacetedBrepGivesItsLargestHorizontalOutline()
         Dim model As New IfcStore

@@ -214,6 +214,32 @@ Namespace Xbim.Ifc4.QuantityResource
     End Class
 End Namespace
 
+Namespace Xbim.Ifc4.GeometricConstraintResource
+    Public Class IfcLocalPlacement
+        Inherits PersistEntity
+        Implements IIfcLocalPlacement
+
+        Public Property PlacementRelTo As IIfcObjectPlacement Implements IIfcLocalPlacement.PlacementRelTo
+        Public Property RelativePlacement As IIfcAxis2Placement Implements IIfcLocalPlacement.RelativePlacement
+
+        Public ReadOnly Property PlacesObject As IEnumerable(Of IIfcProduct) Implements IIfcObjectPlacement.PlacesObject
+            Get
+                Return Model.Instances.OfType(Of IIfcProduct)().Where(Function(p) p.ObjectPlacement Is Me).ToList()
+            End Get
+        End Property
+
+        Public ReadOnly Property ReferencedByPlacements As IEnumerable(Of IIfcLocalPlacement) Implements IIfcObjectPlacement.ReferencedByPlacements
+            Get
+                Return Model.Instances.OfType(Of IIfcLocalPlacement)().Where(Function(p) p.PlacementRelTo Is Me).ToList()
+            End Get
+        End Property
+
+        Public Sub New(model As IModel)
+            MyBase.New(model)
+        End Sub
+    End Class
+End Namespace
+
 Namespace Xbim.Ifc4.GeometryResource
     Public Class IfcCartesianPoint
         Inherits PersistEntity
@@ -418,6 +444,17 @@ Namespace Xbim.Ifc4.GeometricModelResource
         Implements IIfcFacetedBrep
 
         Public Property Outer As IIfcClosedShell Implements IIfcFacetedBrep.Outer
+
+        Public Sub New(model As IModel)
+            MyBase.New(model)
+        End Sub
+    End Class
+
+    Public Class IfcShellBasedSurfaceModel
+        Inherits PersistEntity
+        Implements IIfcShellBasedSurfaceModel
+
+        Public ReadOnly Property SbsmBoundary As IItemSet(Of IIfcShell) = New ItemSet(Of IIfcShell) Implements IIfcShellBasedSurfaceModel.SbsmBoundary
 
         Public Sub New(model As IModel)
             MyBase.New(model)

@@ -1,27 +1,12 @@
 ' Stand-in for the xBIM toolkit (Xbim.Ifc2x3 classes), which no registry here serves: the local
-' placement and the opening element, the two classes that TORTERIO.IFC2 casts to.
+' placement and the opening element of an IFC2x3 model.
 Imports Xbim.Common
 Imports Xbim.Ifc4.Interfaces
 
 Namespace Xbim.Ifc2x3.GeometricConstraintResource
+    ''' <summary>The IFC2x3 local placement; an IFC4 one is not of this class.</summary>
     Public Class IfcLocalPlacement
-        Inherits PersistEntity
-        Implements IIfcLocalPlacement
-
-        Public Property PlacementRelTo As IIfcObjectPlacement Implements IIfcLocalPlacement.PlacementRelTo
-        Public Property RelativePlacement As IIfcAxis2Placement Implements IIfcLocalPlacement.RelativePlacement
-
-        Public ReadOnly Property PlacesObject As IEnumerable(Of IIfcProduct) Implements IIfcObjectPlacement.PlacesObject
-            Get
-                Return Model.Instances.OfType(Of IIfcProduct)().Where(Function(p) p.ObjectPlacement Is Me).ToList()
-            End Get
-        End Property
-
-        Public ReadOnly Property ReferencedByPlacements As IEnumerable(Of IIfcLocalPlacement) Implements IIfcObjectPlacement.ReferencedByPlacements
-            Get
-                Return Model.Instances.OfType(Of IIfcLocalPlacement)().Where(Function(p) p.PlacementRelTo Is Me).ToList()
-            End Get
-        End Property
+        Inherits Xbim.Ifc4.GeometricConstraintResource.IfcLocalPlacement
 
         Public Sub New(model As IModel)
             MyBase.New(model)
