@@ -277,12 +277,10 @@ Module mIFCFunctions
 
         '--------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------- MATRIX TRAFO
         Dim CoordinationList As New TORTERIO.GeomKernel.TORTERIOPointList
-        ' A separate graph holding only this element and the storey is built, so the world matrix
-        ' comes from the element's own placement chain. The point lists follow one another.
+        ' A separate graph holding only this element is built, so the world matrix comes from the
+        ' element's own placement chain. The point lists follow one another.
         Dim TGraph = New Xbim.ModelGeometry.Scene.TransformGraph(tIFCElement.Model)
         TGraph.AddProduct(tIFCElement)
-        TGraph.AddProduct(Floor)
-        Dim tMatrix As Xbim.Common.Geometry.XbimMatrix3D = TGraph(tIFCElement).WorldMatrix()
         For Each OuterShell As TORTERIO.GeomKernel.TORTERIOPointList In GeomKern_PointListList
             CoordinationList.AddRange(Matrik_Transform_NonSpace_Points(OuterShell, TGraph, tIFCElement, Floor))
         Next
@@ -611,7 +609,6 @@ Module mIFCFunctions
             Graph.AddProduct(Element)
         End If
 
-        Dim TransformPlacment As Xbim.Common.Geometry.XbimMatrix3D = Graph(BuildingStorey).WorldMatrix()
         Dim tBuildingStoreyMatrix3D As Xbim.Common.Geometry.XbimMatrix3D = Graph(Element).WorldMatrix()
         If Element.GetType.Equals(GetType(IIfcDoor)) Then
 
@@ -679,7 +676,6 @@ Module mIFCFunctions
             Graph.AddProduct(Element)
         End If
 
-        Dim TransformPlacment As Xbim.Common.Geometry.XbimMatrix3D = Graph(BuildingStorey).WorldMatrix()
         Dim tBuildingStoreyMatrix3D As Xbim.Common.Geometry.XbimMatrix3D = Graph(Element).WorldMatrix()
         If Element.GetType.Equals(GetType(IIfcDoor)) Then
 
