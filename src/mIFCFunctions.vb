@@ -65,7 +65,7 @@ Module mIFCFunctions
     ''' </summary>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Function GetPropertiesFromSpace(ByVal tElement As Xbim.Ifc4.Interfaces.IIfcElement) As List(Of IFCProperty)
+    Function GetPropertiesFromElement(ByVal tElement As Xbim.Ifc4.Interfaces.IIfcElement) As List(Of IFCProperty)
         Dim PropertiesFromSpace As New NameValueCollection
         Dim PropertyList As New List(Of IFCProperty)
 
@@ -230,10 +230,10 @@ Module mIFCFunctions
                 ElseIf TypeOf MapSourceRepresent.Items(0) Is Xbim.Ifc4.Interfaces.IIfcTriangulatedFaceSet Then
                     ' Tessellated and face-based items give all their vertices as points, not an
                     ' ordered outline.
-                    Dim TORTERIOPntListLst = Get2DPointsTrianguletedFaceset(CType(MapSourceRepresent.Items(0), Xbim.Ifc4.Interfaces.IIfcTriangulatedFaceSet))
+                    Dim TORTERIOPntListLst = Get2DPointsTriangulatedFaceset(CType(MapSourceRepresent.Items(0), Xbim.Ifc4.Interfaces.IIfcTriangulatedFaceSet))
                     GeomKern_PointListList.AddRange(TORTERIOPntListLst)
                 ElseIf TypeOf MapSourceRepresent.Items(0) Is Xbim.Ifc4.Interfaces.IIfcPolygonalFaceSet Then
-                    Dim TORTERIOPntListLst = Get2DPointsPolyognakFaceset(CType(MapSourceRepresent.Items(0), Xbim.Ifc4.Interfaces.IIfcPolygonalFaceSet))
+                    Dim TORTERIOPntListLst = Get2DPointsPolygonalFaceset(CType(MapSourceRepresent.Items(0), Xbim.Ifc4.Interfaces.IIfcPolygonalFaceSet))
                     GeomKern_PointListList.AddRange(TORTERIOPntListLst)
                 ElseIf TypeOf MapSourceRepresent.Items(0) Is Xbim.Ifc4.Interfaces.IIfcFaceBasedSurfaceModel Then
                     Dim TORTERIOPntListLst = get2DPointsFromFaceBasedSurfaceModel(CType(MapSourceRepresent.Items(0), Xbim.Ifc4.Interfaces.IIfcFaceBasedSurfaceModel))
@@ -245,7 +245,7 @@ Module mIFCFunctions
                 End If
 
             ElseIf TypeOf IfcObjectRepresentationitem Is Xbim.Ifc4.Interfaces.IIfcPolygonalFaceSet Then
-                Dim TORTERIOPntListLst = Get2DPointsPolyognakFaceset(CType(IfcObjectRepresentationitem, Xbim.Ifc4.Interfaces.IIfcPolygonalFaceSet))
+                Dim TORTERIOPntListLst = Get2DPointsPolygonalFaceset(CType(IfcObjectRepresentationitem, Xbim.Ifc4.Interfaces.IIfcPolygonalFaceSet))
                 GeomKern_PointListList.AddRange(TORTERIOPntListLst)
             ElseIf TypeOf IfcObjectRepresentationitem Is Xbim.Ifc4.Interfaces.IIfcIndexedPolyCurve Then
                 Dim TORTERIOPntLst As New TORTERIO.GeomKernel.TORTERIOPointList
@@ -282,7 +282,7 @@ Module mIFCFunctions
         Dim TGraph = New Xbim.ModelGeometry.Scene.TransformGraph(tIFCElement.Model)
         TGraph.AddProduct(tIFCElement)
         For Each OuterShell As TORTERIO.GeomKernel.TORTERIOPointList In GeomKern_PointListList
-            CoordinationList.AddRange(Matrik_Transform_NonSpace_Points(OuterShell, TGraph, tIFCElement, Floor))
+            CoordinationList.AddRange(Matrix_Transform_NonSpace_Points(OuterShell, TGraph, tIFCElement, Floor))
         Next
 
         Return CoordinationList
@@ -459,7 +459,7 @@ Module mIFCFunctions
         ElseIf TypeOf IfcObjectRepresentationitem Is Xbim.Ifc4.Interfaces.IIfcFacetedBrep Then
             ' A faceted B-rep gives its largest horizontal outline. When none is found tPoint
             ' becomes Nothing, which the transform turns into an empty polygon.
-            Dim tPoints = GetPointsFromFacetedBRepTest(IfcObjectRepresentationitem)
+            Dim tPoints = GetPolygonsFromFacetedBRep(IfcObjectRepresentationitem)
             If tPoints.Count > 0 Then
                 tPoint = tPoints(0)
             Else
@@ -486,7 +486,7 @@ Module mIFCFunctions
             End If
         End If
 
-        Coords = Matrik_Transform_Points(tPoint, Graph, tSpace, Floor)
+        Coords = Matrix_Transform_Points(tPoint, Graph, tSpace, Floor)
 
         Return Coords
 
@@ -500,7 +500,7 @@ Module mIFCFunctions
     ''' <param name="BuildingStorey"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Function Matrik_Transform_Points(Points As TORTERIO.GeomKernel.TORTERIOPolygon, Graph As Xbim.ModelGeometry.Scene.TransformGraph, Space As Xbim.Ifc4.Interfaces.IIfcSpace, BuildingStorey As Xbim.Ifc4.Interfaces.IIfcBuildingStorey)
+    Function Matrix_Transform_Points(Points As TORTERIO.GeomKernel.TORTERIOPolygon, Graph As Xbim.ModelGeometry.Scene.TransformGraph, Space As Xbim.Ifc4.Interfaces.IIfcSpace, BuildingStorey As Xbim.Ifc4.Interfaces.IIfcBuildingStorey)
 
         ' Adds the space to the caller's graph on first use, so this call changes the graph.
         If Graph(Space) Is Nothing Then
@@ -604,7 +604,7 @@ Module mIFCFunctions
     ''' <param name="BuildingStorey"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Function Matrik_Transform_NonSpace_Points(Points As TORTERIO.GeomKernel.TORTERIOPolygon, Graph As Xbim.ModelGeometry.Scene.TransformGraph, Element As Xbim.Ifc4.Interfaces.IIfcElement, BuildingStorey As Xbim.Ifc4.Interfaces.IIfcBuildingStorey, Optional ByVal Wall As Xbim.Ifc4.Interfaces.IIfcWall = Nothing)
+    Function Matrix_Transform_NonSpace_Points(Points As TORTERIO.GeomKernel.TORTERIOPolygon, Graph As Xbim.ModelGeometry.Scene.TransformGraph, Element As Xbim.Ifc4.Interfaces.IIfcElement, BuildingStorey As Xbim.Ifc4.Interfaces.IIfcBuildingStorey, Optional ByVal Wall As Xbim.Ifc4.Interfaces.IIfcWall = Nothing)
         If Graph(Element) Is Nothing Then
             Graph.AddProduct(Element)
         End If
@@ -626,7 +626,7 @@ Module mIFCFunctions
             ' multiplied in either way.
             If Not IfcObjectRepresentationExtruded.Position.Axis Is Nothing Then
                 Dim AngleOld = TORTERIO.GeomKernel.TORTERIOMath.AngleFromXAxis(New TORTERIO.GeomKernel.TORTERIOPoint(0, 0, 0), New TORTERIO.GeomKernel.TORTERIOPoint(IfcObjectRepresentationExtruded.Position.P(0).X, IfcObjectRepresentationExtruded.Position.P(0).Y, 0))
-                ' Mirroring here flips Y (scale 1, -1, 1), while Matrik_Transform_Points flips X.
+                ' Mirroring here flips Y (scale 1, -1, 1), while Matrix_Transform_Points flips X.
                 If IfcObjectRepresentationExtruded.Position.P(2).Z = -1 Then
                     tSpaceMatrix3D.Scale(New Xbim.Common.Geometry.XbimVector3D(1, -1, 1))
                 End If
@@ -671,7 +671,7 @@ Module mIFCFunctions
     ''' <param name="BuildingStorey"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Function Matrik_Transform_NonSpace_Points(Points As TORTERIO.GeomKernel.TORTERIOPointList, Graph As Xbim.ModelGeometry.Scene.TransformGraph, Element As Xbim.Ifc4.Interfaces.IIfcElement, BuildingStorey As Xbim.Ifc4.Interfaces.IIfcBuildingStorey, Optional ByVal Wall As Xbim.Ifc4.Interfaces.IIfcWall = Nothing) As TORTERIO.GeomKernel.TORTERIOPointList
+    Function Matrix_Transform_NonSpace_Points(Points As TORTERIO.GeomKernel.TORTERIOPointList, Graph As Xbim.ModelGeometry.Scene.TransformGraph, Element As Xbim.Ifc4.Interfaces.IIfcElement, BuildingStorey As Xbim.Ifc4.Interfaces.IIfcBuildingStorey, Optional ByVal Wall As Xbim.Ifc4.Interfaces.IIfcWall = Nothing) As TORTERIO.GeomKernel.TORTERIOPointList
         If Graph(Element) Is Nothing Then
             Graph.AddProduct(Element)
         End If
@@ -870,7 +870,7 @@ Module mIFCFunctions
     ''' <param name="FacetedBrepPoints"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Function GetPointsFromFacetedBRepTest(FacetedBrepPoints As Xbim.Ifc4.Interfaces.IIfcFacetedBrep) As List(Of TORTERIO.GeomKernel.TORTERIOPolygon)
+    Function GetPolygonsFromFacetedBRep(FacetedBrepPoints As Xbim.Ifc4.Interfaces.IIfcFacetedBrep) As List(Of TORTERIO.GeomKernel.TORTERIOPolygon)
         Dim tFacetedBrep_Point As Xbim.Ifc4.Interfaces.IIfcFacetedBrep
         tFacetedBrep_Point = FacetedBrepPoints
         Dim tLinePointsList As New List(Of (TORTERIO.GeomKernel.TORTERIOPoint, TORTERIO.GeomKernel.TORTERIOPoint))
@@ -886,21 +886,20 @@ Module mIFCFunctions
                 ' and the next line throws.
                 tPolyLoop = TryCast(Bound.Bound, Xbim.Ifc4.Interfaces.IIfcPolyLoop)
 
-                Dim Point_Of = tPolyLoop.Polygon.Item(0).Z
-                Dim sameCoordinate As Boolean = False
+                Dim FirstZ = tPolyLoop.Polygon.Item(0).Z
+                Dim leavesFirstZ As Boolean = False
                 Dim Pnt As Xbim.Ifc4.Interfaces.IIfcCartesianPoint = Nothing
                 Dim tLine_list As New List(Of (TORTERIO.GeomKernel.TORTERIOPoint, TORTERIO.GeomKernel.TORTERIOPoint))
                 ' Segments join consecutive vertices only; no segment runs from the last vertex
                 ' back to the first.
                 For Each BoundPolyLoop As Xbim.Ifc4.Interfaces.IIfcCartesianPoint In tPolyLoop.Polygon
                     If Not Pnt Is Nothing Then
-                        If Math.Round(BoundPolyLoop.Z, DigitRoundCoord) = Math.Round(Point_Of, DigitRoundCoord) Then
+                        If Math.Round(BoundPolyLoop.Z, DigitRoundCoord) = Math.Round(FirstZ, DigitRoundCoord) Then
                             tLine_list.Add((New TORTERIO.GeomKernel.TORTERIOPoint(Pnt.X, Pnt.Y, Pnt.Z),
                                                     New TORTERIO.GeomKernel.TORTERIOPoint(BoundPolyLoop.X, BoundPolyLoop.Y, BoundPolyLoop.Z)))
                         Else
-                            ' sameCoordinate turns True when a vertex leaves the first vertex's
-                            ' height, and the whole bound is then discarded.
-                            sameCoordinate = True
+                            ' The whole bound is discarded.
+                            leavesFirstZ = True
                             tLine_list = New List(Of (TORTERIO.GeomKernel.TORTERIOPoint, TORTERIO.GeomKernel.TORTERIOPoint))
                             Exit For
                         End If
@@ -908,7 +907,7 @@ Module mIFCFunctions
                     Pnt = BoundPolyLoop
                 Next
 
-                If Not sameCoordinate Then
+                If Not leavesFirstZ Then
                     tCheckLine_ListList.Add(tLine_list)
                 End If
 
@@ -1060,7 +1059,7 @@ Module mIFCFunctions
     ''' <param name="TriangFaceset"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Function Get2DPointsTrianguletedFaceset(TriangFaceset As Xbim.Ifc4.Interfaces.IIfcTriangulatedFaceSet) As List(Of TORTERIO.GeomKernel.TORTERIOPointList)
+    Function Get2DPointsTriangulatedFaceset(TriangFaceset As Xbim.Ifc4.Interfaces.IIfcTriangulatedFaceSet) As List(Of TORTERIO.GeomKernel.TORTERIOPointList)
         Dim GeomKern_PointList As New List(Of TORTERIO.GeomKernel.TORTERIOPointList)
 
 
@@ -1118,18 +1117,17 @@ Module mIFCFunctions
             tPolyLoop = CType(Face.Bounds.Item(0).Bound, Xbim.Ifc4.Interfaces.IIfcPolyLoop)
             Dim tPointList As New TORTERIO.GeomKernel.TORTERIOPointList
             Dim loopZ = tPolyLoop.Polygon.Item(0).Z
-            Dim loopZ_isOnlyOneZ As Boolean = False
+            Dim loopZ_varies As Boolean = False
             For Each BoundPolyLoop As Xbim.Ifc4.Interfaces.IIfcCartesianPoint In tPolyLoop.Polygon
-                ' loopZ_isOnlyOneZ becomes True when a vertex differs in Z, which excludes the
-                ' face.
+                ' A vertex that differs in Z excludes the face.
                 If Not BoundPolyLoop.Z = loopZ Then
-                    loopZ_isOnlyOneZ = True
+                    loopZ_varies = True
                     Exit For
                 End If
                 tPointList.Add(New TORTERIO.GeomKernel.TORTERIOPoint(BoundPolyLoop.X, BoundPolyLoop.Y, BoundPolyLoop.Z))
 
             Next
-            If Not loopZ_isOnlyOneZ Then
+            If Not loopZ_varies Then
                 tPointList = remove2DDuplicates(tPointList)
                 tPointsList.Add(tPointList)
             End If
@@ -1145,7 +1143,7 @@ Module mIFCFunctions
     ''' <param name="PolygonalFaceSet"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Function Get2DPointsPolyognakFaceset(PolygonalFaceSet As Xbim.Ifc4.Interfaces.IIfcPolygonalFaceSet) As List(Of TORTERIO.GeomKernel.TORTERIOPointList)
+    Function Get2DPointsPolygonalFaceset(PolygonalFaceSet As Xbim.Ifc4.Interfaces.IIfcPolygonalFaceSet) As List(Of TORTERIO.GeomKernel.TORTERIOPointList)
         Dim GeomKern_PointList As New List(Of TORTERIO.GeomKernel.TORTERIOPointList)
 
 
@@ -1179,7 +1177,7 @@ Module mIFCFunctions
                 Dim newPolygon As New TORTERIO.GeomKernel.TORTERIOPointList
                 Dim tPolyLoop As Xbim.Ifc4.Interfaces.IIfcPolyLoop
                 tPolyLoop = TryCast(Bound.Bound, Xbim.Ifc4.Interfaces.IIfcPolyLoop)
-                Dim Bound_Z_Coodinate = CType(tPolyLoop.Polygon.First, Xbim.Ifc4.Interfaces.IIfcCartesianPoint).Coordinates(2).Value
+                Dim Bound_Z_Coordinate = CType(tPolyLoop.Polygon.First, Xbim.Ifc4.Interfaces.IIfcCartesianPoint).Coordinates(2).Value
                 For Each BoundPolyLoop As Xbim.Ifc4.Interfaces.IIfcCartesianPoint In tPolyLoop.Polygon
                     If BoundPolyLoop.Z = 0 Then
                         newPolygon.Add(New TORTERIO.GeomKernel.TORTERIOPoint(BoundPolyLoop.X, BoundPolyLoop.Y, 0))
@@ -1196,26 +1194,26 @@ Module mIFCFunctions
     ''' must be the Xbim.Ifc4 class, not just the interface; the CType throws for any other
     ''' implementation.
     ''' </summary>
-    Function Get_IfcArbitraryProfileDefWithVoids_Points(InsideOpening As Xbim.Ifc4.Interfaces.IIfcArbitraryProfileDefWithVoids)
-        Dim tVoids = CType(InsideOpening, Xbim.Ifc4.ProfileResource.IfcArbitraryProfileDefWithVoids).InnerCurves
+    Function Get_IfcArbitraryProfileDefWithVoids_Points(ProfileWithVoids As Xbim.Ifc4.Interfaces.IIfcArbitraryProfileDefWithVoids)
+        Dim tVoids = CType(ProfileWithVoids, Xbim.Ifc4.ProfileResource.IfcArbitraryProfileDefWithVoids).InnerCurves
         Dim tPolygonLst As New TORTERIO.GeomKernel.TORTERIOPolygon
         If tPolygonLst.ChildPolygons Is Nothing Then tPolygonLst.ChildPolygons = New List(Of TORTERIO.GeomKernel.TORTERIOPolygon)
-        If TypeOf InsideOpening.OuterCurve Is Xbim.Ifc4.Interfaces.IIfcPolyline Then
-            tPolygonLst.Points = GetPointsFromIfcPolyLine(InsideOpening.OuterCurve).Points
-        ElseIf TypeOf InsideOpening.OuterCurve Is Xbim.Ifc4.Interfaces.IIfcCompositeCurve Then
-            tPolygonLst.Points = GetPointsFromCompositeCurve(InsideOpening.OuterCurve).Points
+        If TypeOf ProfileWithVoids.OuterCurve Is Xbim.Ifc4.Interfaces.IIfcPolyline Then
+            tPolygonLst.Points = GetPointsFromIfcPolyLine(ProfileWithVoids.OuterCurve).Points
+        ElseIf TypeOf ProfileWithVoids.OuterCurve Is Xbim.Ifc4.Interfaces.IIfcCompositeCurve Then
+            tPolygonLst.Points = GetPointsFromCompositeCurve(ProfileWithVoids.OuterCurve).Points
         End If
-        For Each AretCurve As Xbim.Ifc4.GeometryResource.IfcCurve In tVoids
+        For Each InnerCurve As Xbim.Ifc4.GeometryResource.IfcCurve In tVoids
 
             Dim Polygon As New TORTERIO.GeomKernel.TORTERIOPolygon
 
-            If TypeOf AretCurve Is Xbim.Ifc4.Interfaces.IIfcPolyline Then
-                Dim tPolyLst As TORTERIO.GeomKernel.TORTERIOPolygon = GetPointsFromIfcPolyLine(AretCurve)
+            If TypeOf InnerCurve Is Xbim.Ifc4.Interfaces.IIfcPolyline Then
+                Dim tPolyLst As TORTERIO.GeomKernel.TORTERIOPolygon = GetPointsFromIfcPolyLine(InnerCurve)
                 For Each Point As TORTERIO.GeomKernel.TORTERIOPoint In tPolyLst.Points
                     If Point.z = 0 Then Polygon.Points.Add(New TORTERIO.GeomKernel.TORTERIOPoint(Point.x, Point.y, 0))
                 Next
-            ElseIf TypeOf AretCurve Is Xbim.Ifc4.Interfaces.IIfcCompositeCurve Then
-                Dim tPoiLst As TORTERIO.GeomKernel.TORTERIOPolygon = GetPointsFromCompositeCurve(AretCurve)
+            ElseIf TypeOf InnerCurve Is Xbim.Ifc4.Interfaces.IIfcCompositeCurve Then
+                Dim tPoiLst As TORTERIO.GeomKernel.TORTERIOPolygon = GetPointsFromCompositeCurve(InnerCurve)
                 For Each Point As TORTERIO.GeomKernel.TORTERIOPoint In tPoiLst.Points
                     If Point.z = 0 Then Polygon.Points.Add(New TORTERIO.GeomKernel.TORTERIOPoint(Point.x, Point.y, 0))
                 Next
@@ -1286,12 +1284,12 @@ Module mIFCFunctions
     ''' (1,-0.5), (1,0.5), (-1,0.5), (-1,-0.5). Only the Location of the profile Position is used;
     ''' its direction is not read.
     ''' </summary>
-    Function Get_IfcRectangleProfileDef_Points(Space_In_Story As Xbim.Ifc4.Interfaces.IIfcRectangleProfileDef,
+    Function Get_IfcRectangleProfileDef_Points(RectangleProfile As Xbim.Ifc4.Interfaces.IIfcRectangleProfileDef,
                                      Optional IFCElement As Xbim.Ifc4.Interfaces.IIfcElement = Nothing) As Object
 
         Dim InternalCoordList As New TORTERIO.GeomKernel.TORTERIOPointList
         Dim tInt_rectProfile As Xbim.Ifc4.Interfaces.IIfcRectangleProfileDef
-        tInt_rectProfile = Space_In_Story
+        tInt_rectProfile = RectangleProfile
 
         Dim CenterPoint As Xbim.Common.Geometry.XbimPoint3D
         ' NaN coordinates of the location become 0.
@@ -1361,11 +1359,11 @@ Module mIFCFunctions
     ''' <summary>
     ''' Keeps points whose Z is 0 or NaN, with Z set to 0; points at any other height are dropped.
     ''' </summary>
-    Function GetPointsFromIfcPolyLine(Aussen_Objeckt As Xbim.Ifc4.Interfaces.IIfcPolyline) As TORTERIO.GeomKernel.TORTERIOPolygon
+    Function GetPointsFromIfcPolyLine(PolyLine As Xbim.Ifc4.Interfaces.IIfcPolyline) As TORTERIO.GeomKernel.TORTERIOPolygon
 
 
         Dim tOuterLine As Xbim.Common.IItemSet(Of Xbim.Ifc4.Interfaces.IIfcCartesianPoint)
-        tOuterLine = Aussen_Objeckt.Points
+        tOuterLine = PolyLine.Points
 
         Dim Polygon_Line As New TORTERIO.GeomKernel.TORTERIOPolygon
         For Each Point As Xbim.Ifc4.Interfaces.IIfcCartesianPoint In tOuterLine
@@ -1376,12 +1374,12 @@ Module mIFCFunctions
         Return Polygon_Line
     End Function
 
-    Function Get_IFCCircle_Points(IFC_Cirlce As Xbim.Ifc4.Interfaces.IIfcCircle) As TORTERIO.GeomKernel.TORTERIOPolygon
+    Function Get_IFCCircle_Points(Circle As Xbim.Ifc4.Interfaces.IIfcCircle) As TORTERIO.GeomKernel.TORTERIOPolygon
 
         Dim Polygon_circle As New TORTERIO.GeomKernel.TORTERIOPolygon
 
         Dim tCircle As Xbim.Ifc4.Interfaces.IIfcCircle
-        tCircle = IFC_Cirlce
+        tCircle = Circle
 
         Dim tPosition = CType(tCircle.Position, Xbim.Ifc4.Interfaces.IIfcAxis2Placement2D)
 

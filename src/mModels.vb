@@ -34,18 +34,18 @@ Public Class IFCElement
         ''coordinates- origin and elevation
         Dim pos As TORTERIOPoint = Nothing
 
-        Dim sucess As Boolean = True
+        Dim success As Boolean = True
 
         If tElement.GlobalId.ToString() = "3L1Pj8ZYvDR8YXj_j7vEFs" Then
             Debug.Print("")
         End If
 
-        Dim t As IIfcCartesianPoint
+        Dim referencingLocation As IIfcCartesianPoint
         Try
 
             If tElement.ObjectPlacement.ReferencedByPlacements.Count > 0 Then
                 Try
-                    t = CType(tElement.ObjectPlacement.ReferencedByPlacements(0).RelativePlacement, IIfcPlacement).Location
+                    referencingLocation = CType(tElement.ObjectPlacement.ReferencedByPlacements(0).RelativePlacement, IIfcPlacement).Location
                 Catch ex As Exception
 
                 End Try
@@ -65,30 +65,30 @@ Public Class IFCElement
             Dim myWorldmatrix As XbimMatrix3D = Graph(CType(tElement, IIfcProduct)).WorldMatrix()
 
 
-            If t IsNot Nothing Then
+            If referencingLocation IsNot Nothing Then
                 ' The location of the first placement that references this one is mapped through
                 ' the element's world matrix.
-                Dim mysrs As XbimPoint3D = myWorldmatrix.Transform(New XbimPoint3D(t.X, t.Y, t.Z))
-                pos = New TORTERIOPoint(mysrs.X, mysrs.Y, mysrs.Z)
+                Dim worldPoint As XbimPoint3D = myWorldmatrix.Transform(New XbimPoint3D(referencingLocation.X, referencingLocation.Y, referencingLocation.Z))
+                pos = New TORTERIOPoint(worldPoint.X, worldPoint.Y, worldPoint.Z)
             Else
-                Dim test As IIfcCartesianPoint = CType(CType(CType(tElement, IIfcProduct).ObjectPlacement, IIfcLocalPlacement). _
+                Dim placementLocation As IIfcCartesianPoint = CType(CType(CType(tElement, IIfcProduct).ObjectPlacement, IIfcLocalPlacement). _
                     RelativePlacement, IIfcPlacement).Location
 
 
-                If test.X = 0 AndAlso test.Y = 0 Then
+                If placementLocation.X = 0 AndAlso placementLocation.Y = 0 Then
                     'Origin is 0
                     If (CType(tElement, IIfcProduct).Representation IsNot Nothing) Then
                         If TypeOf CType(tElement, IIfcProduct).Representation.Representations(0).Items(0) Is IIfcMappedItem Then
 
                             Dim iFCCartesianPoint As IIfcCartesianPoint = CType(CType(tElement, IIfcProduct).Representation.Representations(0).Items(0), IIfcMappedItem).MappingTarget.LocalOrigin
-                            test = iFCCartesianPoint
+                            placementLocation = iFCCartesianPoint
                         ElseIf TypeOf CType(tElement, IIfcProduct).Representation.Representations(0).Items(0) Is IIfcExtrudedAreaSolid Then
                             Dim iFCPr2 As IIfcPlacement = CType(CType(tElement, IIfcProduct).Representation. _
                                                                Representations(0).Items(0),  _
                                                                IIfcExtrudedAreaSolid).Position
 
                             Dim iFCCartesianPoint As IIfcCartesianPoint = iFCPr2.Location
-                            test = iFCCartesianPoint
+                            placementLocation = iFCCartesianPoint
                         End If
 
 
@@ -102,18 +102,18 @@ Public Class IFCElement
                 If pos Is Nothing Then
                     pos = New TORTERIOPoint(0, 0, 0)
                 End If
-                Dim mysrs As XbimPoint3D = myWorldmatrix.Transform(New XbimPoint3D(pos.x, pos.y, pos.z))
-                pos = New TORTERIOPoint(mysrs.X, mysrs.Y, mysrs.Z)
+                Dim worldPoint As XbimPoint3D = myWorldmatrix.Transform(New XbimPoint3D(pos.x, pos.y, pos.z))
+                pos = New TORTERIOPoint(worldPoint.X, worldPoint.Y, worldPoint.Z)
 
             End If
         Catch ex As Exception
-            ' Any failure while finding the position leaves sucess False, so name, storey,
+            ' Any failure while finding the position leaves success False, so name, storey,
             ' identifiers, properties and lines all stay unset.
-            sucess = False
+            success = False
             Debug.Print("New IFCElement Fehler: " & ex.Message)
         End Try
 
-        If sucess Then
+        If success Then
 
             Storey = CType(Floor, IIfcRoot).Name.Value
             GlobalID = CType(tElement, IIfcRoot).GlobalId
@@ -122,7 +122,7 @@ Public Class IFCElement
 
             Position = pos
 
-            Properties = mIFCFunctions.GetPropertiesFromSpace(tElement)
+            Properties = mIFCFunctions.GetPropertiesFromElement(tElement)
             If pDrawRepresentationLines Then
                 If CType(tElement, IIfcProduct).Representation IsNot Nothing Then
                     ' Lines gets one entry per representation, and each entry is built from the
@@ -257,7 +257,7 @@ Public Class IFCDoor
         End If
 
 
-        Properties = GetPropertiesFromSpace(tDoor)
+        Properties = GetPropertiesFromElement(tDoor)
 
         Dim oHProperty As New IFCProperty
         Dim oWProperty As New IFCProperty
@@ -292,16 +292,16 @@ Public Class IFCDoor
                     Dim monMatrix As XbimMatrix3D = monGraph(tDoor).WorldMatrix()
                     Dim monRotation As Double = 0
 
-                    Dim test As IIfcLocalPlacement = TryCast(tDoor.ObjectPlacement, IIfcLocalPlacement)
-                    If test IsNot Nothing Then
-                        Dim t2 As IIfcAxis2Placement3D = TryCast(test.RelativePlacement, IIfcAxis2Placement3D)
-                        If t2 IsNot Nothing Then
-                            If t2.RefDirection IsNot Nothing Then
-                                Dim t As IItemSet(Of IfcReal) = t2.RefDirection.DirectionRatios
+                    Dim localPlacement As IIfcLocalPlacement = TryCast(tDoor.ObjectPlacement, IIfcLocalPlacement)
+                    If localPlacement IsNot Nothing Then
+                        Dim axisPlacement As IIfcAxis2Placement3D = TryCast(localPlacement.RelativePlacement, IIfcAxis2Placement3D)
+                        If axisPlacement IsNot Nothing Then
+                            If axisPlacement.RefDirection IsNot Nothing Then
+                                Dim refDirectionRatios As IItemSet(Of IfcReal) = axisPlacement.RefDirection.DirectionRatios
                                 ' Atan2 of the RefDirection Y and X ratios gives the door's turn
                                 ' about the vertical axis in radians; (0, 1) gives pi/2. Rotation
                                 ' stays 0 without a 3D axis placement or RefDirection.
-                                Dim rad As Double = Math.Atan2(t(1), t(0))
+                                Dim rad As Double = Math.Atan2(refDirectionRatios(1), refDirectionRatios(0))
                                 Dim deg As Double = rad * (180 / Math.PI)
                                 monRotation = rad
                                 Rotation = rad
@@ -312,11 +312,11 @@ Public Class IFCDoor
 
 
                     ' The context must already hold a shape instance for this door's entity label.
-                    Dim sd As XbimShapeInstance = context.ShapeInstances().FirstOrDefault(Function(i) i.IfcProductLabel = tDoor.EntityLabel)
+                    Dim shapeInstance As XbimShapeInstance = context.ShapeInstances().FirstOrDefault(Function(i) i.IfcProductLabel = tDoor.EntityLabel)
 
-                    Dim a As XbimRect3D = sd.BoundingBox
-                    Dim min As XbimPoint3D = sd.Transformation().Transform(a.Min)
-                    Dim mx As XbimPoint3D = sd.Transformation().Transform(a.Max)
+                    Dim boundingBox As XbimRect3D = shapeInstance.BoundingBox
+                    Dim min As XbimPoint3D = shapeInstance.Transformation().Transform(boundingBox.Min)
+                    Dim mx As XbimPoint3D = shapeInstance.Transformation().Transform(boundingBox.Max)
 
                     ' The centre is the midpoint of the transformed bounding-box corners, with Z
                     ' flattened to 0; corners (1,2,0) and (3,4,3) give (2,3,0).
