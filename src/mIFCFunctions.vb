@@ -1,4 +1,3 @@
-Imports System.Collections.Specialized
 Imports Xbim.Ifc4
 Imports Xbim.Ifc4.Interfaces
 
@@ -14,7 +13,6 @@ Module mIFCFunctions
     ''' <returns></returns>
     ''' <remarks></remarks>
     Function GetPropertiesFromSpace(ByVal tElement As Xbim.Ifc4.Interfaces.IIfcSpace) As List(Of IFCProperty)
-        Dim PropertiesFromSpace As New NameValueCollection
         Dim PropertyList As New List(Of IFCProperty)
 
         For Each relDefBy As IIfcRelDefinesByProperties In tElement.IsDefinedBy
@@ -23,7 +21,6 @@ Module mIFCFunctions
                 ' Only the first definition of the select supplies the set name, which is copied
                 ' to every property of this relation.
                 Dim propertySetName = propertySet.PropertySetDefinitions.ElementAtOrDefault(0).Name.Value.Value
-                Dim psStep = propertySet.PropertySetDefinitions.ElementAtOrDefault(0).GlobalId.Value
                 ' Only property sets contribute; quantity sets and other definitions are skipped.
                 If TypeOf propertySet Is IIfcPropertySet Then
                     For Each prop As Xbim.Ifc4.Interfaces.IIfcProperty In CType(propertySet, IIfcPropertySet).HasProperties
@@ -66,7 +63,6 @@ Module mIFCFunctions
     ''' <returns></returns>
     ''' <remarks></remarks>
     Function GetPropertiesFromElement(ByVal tElement As Xbim.Ifc4.Interfaces.IIfcElement) As List(Of IFCProperty)
-        Dim PropertiesFromSpace As New NameValueCollection
         Dim PropertyList As New List(Of IFCProperty)
 
         For Each relDefBy As IIfcRelDefinesByProperties In tElement.IsDefinedBy
@@ -158,11 +154,9 @@ Module mIFCFunctions
             ElseIf TypeOf IfcObjectRepresentationitem Is Xbim.Ifc4.Interfaces.IIfcFacetedBrep Then
                 GeomKern_PointListList.Add(GetPointsFromFacetedBRep(IfcObjectRepresentationitem))
             ElseIf TypeOf IfcObjectRepresentationitem Is Xbim.Ifc4.Interfaces.IIfcBoundingBox Then
-                Dim IfcObjectrepresentExtruded As Xbim.Ifc4.Interfaces.IIfcRepresentationItem
                 ' A bounding box in the first representation is replaced by the first item of the
                 ' second representation, which must therefore exist.
-                IfcObjectrepresentExtruded = tIFCElement.Representation.Representations(1).Items(0)
-                GeomKern_PointListList.Add(GetPointsFromIIfcBoundingBox(IfcObjectrepresentExtruded).Points)
+                GeomKern_PointListList.Add(GetPointsFromIIfcBoundingBox(tIFCElement.Representation.Representations(1).Items(0)).Points)
             ElseIf TypeOf IfcObjectRepresentationitem Is Xbim.Ifc4.Interfaces.IIfcMappedItem Then
                 Dim RepresentitemMapItem As Xbim.Ifc4.Interfaces.IIfcMappedItem = CType(IfcObjectRepresentationitem, Xbim.Ifc4.Interfaces.IIfcMappedItem)
                 ' The mapped item is read through its mapping source; the points stay in the frame
@@ -173,7 +167,6 @@ Module mIFCFunctions
                     GeomKern_PointListList.Add(GetPointsFromFacetedBRep(CType(MapSourceRepresent.Items(0), Xbim.Ifc4.Interfaces.IIfcFacetedBrep)))
                 ElseIf TypeOf MapSourceRepresent.Items(0) Is Xbim.Ifc4.Interfaces.IIfcExtrudedAreaSolid Then
                     Dim IfcObjectLines As Xbim.Ifc4.Interfaces.IIfcPolyline
-                    Dim ID As String = ""
                     Dim tPoint As New TORTERIO.GeomKernel.TORTERIOPolygon
                     If TypeOf CType(MapSourceRepresent.Items(0), Xbim.Ifc4.Interfaces.IIfcExtrudedAreaSolid).SweptArea Is Xbim.Ifc4.Interfaces.IIfcArbitraryClosedProfileDef Then
                         ' Matches the exact runtime class name, so subclasses such as
@@ -272,8 +265,6 @@ Module mIFCFunctions
                 Debug.Print(IfcObjectRepresentationitem.GetType.ToString)
             End If
         End If
-
-        Dim SwapPoints As Object = Nothing
 
         '--------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------- MATRIX TRAFO
         Dim CoordinationList As New TORTERIO.GeomKernel.TORTERIOPointList
@@ -419,7 +410,6 @@ Module mIFCFunctions
     ''' <returns></returns>
     ''' <remarks></remarks>
     Function Get_Points_From_Space(Graph As Xbim.ModelGeometry.Scene.TransformGraph, tSpace As Xbim.Ifc4.Interfaces.IIfcSpace, Floor As Xbim.Ifc4.Interfaces.IIfcBuildingStorey) As TORTERIO.GeomKernel.TORTERIOPolygon
-        Dim Coords As Object
         Dim tPoint As New TORTERIO.GeomKernel.TORTERIOPolygon
         If tPoint.ChildPolygons Is Nothing Then tPoint.ChildPolygons = New List(Of TORTERIO.GeomKernel.TORTERIOPolygon)
 
@@ -467,11 +457,9 @@ Module mIFCFunctions
             End If
 
         ElseIf TypeOf IfcObjectRepresentationitem Is Xbim.Ifc4.Interfaces.IIfcBoundingBox Then
-            Dim IfcObjectrepresentExtruded As Xbim.Ifc4.Interfaces.IIfcRepresentationItem
             ' When the first representation holds a bounding box, the first item of the second
             ' representation is used instead, so a second representation must exist.
-            IfcObjectrepresentExtruded = tSpace.Representation.Representations(1).Items(0)
-            tPoint = GetPointsFromIIfcBoundingBox(IfcObjectrepresentExtruded)
+            tPoint = GetPointsFromIIfcBoundingBox(tSpace.Representation.Representations(1).Items(0))
         ElseIf TypeOf IfcObjectRepresentationitem Is Xbim.Ifc4.GeometricModelResource.IfcPolygonalFaceSet Then
             ' The test above uses the Xbim.Ifc4 class, not the interface, so only IFC4 entities
             ' take this branch.
@@ -486,9 +474,7 @@ Module mIFCFunctions
             End If
         End If
 
-        Coords = Matrix_Transform_Points(tPoint, Graph, tSpace, Floor)
-
-        Return Coords
+        Return Matrix_Transform_Points(tPoint, Graph, tSpace, Floor)
 
     End Function
     ''' <summary>
@@ -508,9 +494,7 @@ Module mIFCFunctions
         End If
 
         Dim TransformPlacment As Xbim.Common.Geometry.XbimMatrix3D = Graph(BuildingStorey).WorldMatrix()
-        Dim tBuildingStoreyMatrix3D As Xbim.Common.Geometry.XbimMatrix3D = Graph(Space).WorldMatrix()
-        ' tBuildingStoreyMatrix3D and tSpaceMatrix3D both hold the world matrix of the space.
-        Dim tSpaceMatrix3D As Xbim.Common.Geometry.XbimMatrix3D = tBuildingStoreyMatrix3D
+        Dim tSpaceMatrix3D As Xbim.Common.Geometry.XbimMatrix3D = Graph(Space).WorldMatrix()
 
         Dim IfcObjectRepresentationitem As Xbim.Ifc4.Interfaces.IIfcRepresentationItem
         IfcObjectRepresentationitem = Space.Representation.Representations(0).Items(0)
@@ -609,11 +593,10 @@ Module mIFCFunctions
             Graph.AddProduct(Element)
         End If
 
-        Dim tBuildingStoreyMatrix3D As Xbim.Common.Geometry.XbimMatrix3D = Graph(Element).WorldMatrix()
         If Element.GetType.Equals(GetType(IIfcDoor)) Then
 
         End If
-        Dim tSpaceMatrix3D As Xbim.Common.Geometry.XbimMatrix3D = tBuildingStoreyMatrix3D
+        Dim tSpaceMatrix3D As Xbim.Common.Geometry.XbimMatrix3D = Graph(Element).WorldMatrix()
 
         Dim IfcObjectRepresentationitem As Xbim.Ifc4.Interfaces.IIfcRepresentationItem
         IfcObjectRepresentationitem = Element.Representation.Representations(0).Items(0)
@@ -676,11 +659,10 @@ Module mIFCFunctions
             Graph.AddProduct(Element)
         End If
 
-        Dim tBuildingStoreyMatrix3D As Xbim.Common.Geometry.XbimMatrix3D = Graph(Element).WorldMatrix()
         If Element.GetType.Equals(GetType(IIfcDoor)) Then
 
         End If
-        Dim tSpaceMatrix3D As Xbim.Common.Geometry.XbimMatrix3D = tBuildingStoreyMatrix3D
+        Dim tSpaceMatrix3D As Xbim.Common.Geometry.XbimMatrix3D = Graph(Element).WorldMatrix()
 
         Dim IfcObjectRepresentationitem As Xbim.Ifc4.Interfaces.IIfcRepresentationItem
         IfcObjectRepresentationitem = Element.Representation.Representations(0).Items(0)
@@ -731,7 +713,6 @@ Module mIFCFunctions
     ''' <returns></returns>
     ''' <remarks></remarks>
     Function GetPointsFromIfcPolygonalFaceSet(PolyFaceSet As Xbim.Ifc4.Interfaces.IIfcPolygonalFaceSet)
-        Dim Counter As New Dictionary(Of System.Type, Integer)
         Dim tPolygonalFace_Points As New TORTERIO.GeomKernel.TORTERIOPolygon
         If tPolygonalFace_Points.ChildPolygons Is Nothing Then tPolygonalFace_Points.ChildPolygons = New List(Of TORTERIO.GeomKernel.TORTERIOPolygon)
 
@@ -747,7 +728,6 @@ Module mIFCFunctions
             ' points with Z 0 are needed, since with one the Points(1) lookup throws.
             tPolygonalFace_Points.Points.Insert(0, tPolygonalFace_Points.Points(1))
             tPolygonalFace_Points.Points.RemoveAt(2)
-            Dim tsdf = ""
         End If
         Return tPolygonalFace_Points
     End Function
@@ -759,21 +739,14 @@ Module mIFCFunctions
     ''' <returns></returns>
     ''' <remarks></remarks>
     Function GetPointsFromFacetedBRep(FacetedBrepPoints As Xbim.Ifc4.Interfaces.IIfcFacetedBrep) As TORTERIO.GeomKernel.TORTERIOPointList
-        Dim GeomKern_PointList As TORTERIO.GeomKernel.TORTERIOPointList
-        Dim Counter As New Dictionary(Of System.Type, Integer)
-        Dim tFacetedBrep_Poinzt As Xbim.Ifc4.Interfaces.IIfcFacetedBrep
-        tFacetedBrep_Poinzt = FacetedBrepPoints
         Dim tResult_Points As New TORTERIO.GeomKernel.TORTERIOPointList
-        GeomKern_PointList = New TORTERIO.GeomKernel.TORTERIOPointList
         Dim tLinePointsList As New List(Of (TORTERIO.GeomKernel.TORTERIOPoint, TORTERIO.GeomKernel.TORTERIOPoint))
 
-        For Each Face As Xbim.Ifc4.Interfaces.IIfcFace In CType(tFacetedBrep_Poinzt.Outer, Xbim.Ifc4.Interfaces.IIfcConnectedFaceSet).CfsFaces
+        For Each Face As Xbim.Ifc4.Interfaces.IIfcFace In CType(FacetedBrepPoints.Outer, Xbim.Ifc4.Interfaces.IIfcConnectedFaceSet).CfsFaces
             Dim tPointList As New TORTERIO.GeomKernel.TORTERIOPolygon
             Dim tArea As Double = 0
             For Each Bound As Xbim.Ifc4.Interfaces.IIfcFaceBound In Face.Bounds
                 Dim newPolygon As New TORTERIO.GeomKernel.TORTERIOPolygon
-                If Not Counter.ContainsKey(Bound.GetType) Then Counter.Add(Bound.GetType, 0)
-                Counter(Bound.GetType) += 1
 
 
                 Dim tPolyLoop As Xbim.Ifc4.Interfaces.IIfcPolyLoop
@@ -861,8 +834,7 @@ Module mIFCFunctions
 
         Next
         Dim test As List(Of TORTERIO.GeomKernel.TORTERIOPolygon) = lineEndToEndConnection(tLinePointsList, 8)
-        GeomKern_PointList = tResult_Points
-        Return GeomKern_PointList
+        Return tResult_Points
     End Function
     ''' <summary>
     ''' Resultpoints FaceBrep
@@ -871,14 +843,12 @@ Module mIFCFunctions
     ''' <returns></returns>
     ''' <remarks></remarks>
     Function GetPolygonsFromFacetedBRep(FacetedBrepPoints As Xbim.Ifc4.Interfaces.IIfcFacetedBrep) As List(Of TORTERIO.GeomKernel.TORTERIOPolygon)
-        Dim tFacetedBrep_Point As Xbim.Ifc4.Interfaces.IIfcFacetedBrep
-        tFacetedBrep_Point = FacetedBrepPoints
         Dim tLinePointsList As New List(Of (TORTERIO.GeomKernel.TORTERIOPoint, TORTERIO.GeomKernel.TORTERIOPoint))
         Dim tCheckLine_ListList As New List(Of List(Of (TORTERIO.GeomKernel.TORTERIOPoint, TORTERIO.GeomKernel.TORTERIOPoint)))
 
         Dim DigitRoundCoord As Integer = 6
 
-        For Each Face As Xbim.Ifc4.Interfaces.IIfcFace In CType(tFacetedBrep_Point.Outer, Xbim.Ifc4.Interfaces.IIfcConnectedFaceSet).CfsFaces
+        For Each Face As Xbim.Ifc4.Interfaces.IIfcFace In CType(FacetedBrepPoints.Outer, Xbim.Ifc4.Interfaces.IIfcConnectedFaceSet).CfsFaces
 
             For Each Bound As Xbim.Ifc4.Interfaces.IIfcFaceBound In Face.Bounds
                 Dim tPolyLoop As Xbim.Ifc4.Interfaces.IIfcPolyLoop
@@ -1163,14 +1133,11 @@ Module mIFCFunctions
 
     Function GetLinesFromFacetedBRep(FacetedBrepPoints As Xbim.Ifc4.Interfaces.IIfcFacetedBrep) As List(Of TORTERIO.GeomKernel.TORTERIOPointList)
         Dim GeomKern_PointList As List(Of TORTERIO.GeomKernel.TORTERIOPointList)
-        Dim Counter As New Dictionary(Of System.Type, Integer)
-        Dim tFacetedBrep_Poinzt As Xbim.Ifc4.Interfaces.IIfcFacetedBrep
-        tFacetedBrep_Poinzt = FacetedBrepPoints
         Dim tResult_Points As New TORTERIO.GeomKernel.TORTERIOPolygon
         If tResult_Points.ChildPolygons Is Nothing Then tResult_Points.ChildPolygons = New List(Of TORTERIO.GeomKernel.TORTERIOPolygon)
 
         GeomKern_PointList = New List(Of TORTERIO.GeomKernel.TORTERIOPointList)
-        For Each Face As Xbim.Ifc4.Interfaces.IIfcFace In CType(tFacetedBrep_Poinzt.Outer, Xbim.Ifc4.Interfaces.IIfcConnectedFaceSet).CfsFaces
+        For Each Face As Xbim.Ifc4.Interfaces.IIfcFace In CType(FacetedBrepPoints.Outer, Xbim.Ifc4.Interfaces.IIfcConnectedFaceSet).CfsFaces
             Dim tPointList As New TORTERIO.GeomKernel.TORTERIOPolygon
             Dim tArea As Double = 0
             For Each Bound As Xbim.Ifc4.Interfaces.IIfcFaceBound In Face.Bounds
@@ -1288,14 +1255,12 @@ Module mIFCFunctions
                                      Optional IFCElement As Xbim.Ifc4.Interfaces.IIfcElement = Nothing) As Object
 
         Dim InternalCoordList As New TORTERIO.GeomKernel.TORTERIOPointList
-        Dim tInt_rectProfile As Xbim.Ifc4.Interfaces.IIfcRectangleProfileDef
-        tInt_rectProfile = RectangleProfile
 
         Dim CenterPoint As Xbim.Common.Geometry.XbimPoint3D
         ' NaN coordinates of the location become 0.
-        CenterPoint = iifcCartPointToIfcPoint3d(tInt_rectProfile.Position.Location)
-        Dim XLen As Double = tInt_rectProfile.XDim.Value    ' Die Breite in m (ACHTUNG auf die Einheiten achten !!!)
-        Dim YLen As Double = tInt_rectProfile.YDim.Value    ' Die Tiefe in m
+        CenterPoint = iifcCartPointToIfcPoint3d(RectangleProfile.Position.Location)
+        Dim XLen As Double = RectangleProfile.XDim.Value    ' Die Breite in m (ACHTUNG auf die Einheiten achten !!!)
+        Dim YLen As Double = RectangleProfile.YDim.Value    ' Die Tiefe in m
         '----------------------------------------------------------------------------------------------------------
         If Not IFCElement Is Nothing AndAlso IFCElement.GetType.Name.ToUpper = "IFCOPENINGELEMENT" Then
             Dim tOpening As Xbim.Ifc2x3.ProductExtension.IfcOpeningElement = TryCast(IFCElement, Xbim.Ifc2x3.ProductExtension.IfcOpeningElement)
@@ -1362,11 +1327,9 @@ Module mIFCFunctions
     Function GetPointsFromIfcPolyLine(PolyLine As Xbim.Ifc4.Interfaces.IIfcPolyline) As TORTERIO.GeomKernel.TORTERIOPolygon
 
 
-        Dim tOuterLine As Xbim.Common.IItemSet(Of Xbim.Ifc4.Interfaces.IIfcCartesianPoint)
-        tOuterLine = PolyLine.Points
 
         Dim Polygon_Line As New TORTERIO.GeomKernel.TORTERIOPolygon
-        For Each Point As Xbim.Ifc4.Interfaces.IIfcCartesianPoint In tOuterLine
+        For Each Point As Xbim.Ifc4.Interfaces.IIfcCartesianPoint In PolyLine.Points
             If Point.Z = 0 OrElse Double.IsNaN(Point.Z) Then
                 Polygon_Line.Points.Add(New TORTERIO.GeomKernel.TORTERIOPoint(Point.X, Point.Y, 0))
             End If
@@ -1378,10 +1341,7 @@ Module mIFCFunctions
 
         Dim Polygon_circle As New TORTERIO.GeomKernel.TORTERIOPolygon
 
-        Dim tCircle As Xbim.Ifc4.Interfaces.IIfcCircle
-        tCircle = Circle
-
-        Dim tPosition = CType(tCircle.Position, Xbim.Ifc4.Interfaces.IIfcAxis2Placement2D)
+        Dim tPosition = CType(Circle.Position, Xbim.Ifc4.Interfaces.IIfcAxis2Placement2D)
 
         Dim Cartp As Xbim.Ifc4.Interfaces.IIfcCartesianPoint = tPosition.Location
 

@@ -52,8 +52,6 @@ Public Class IFCElement
 
             End If
 
-            Dim myelementtypename As String = tElement.GetType().Name.ToUpper()
-
 
             'get the relative placement recursively
             Dim pr As TORTERIOPoint = getRelativeplacement(CType(CType(tElement, IIfcProduct).ObjectPlacement, IIfcLocalPlacement).PlacementRelTo)
@@ -80,15 +78,11 @@ Public Class IFCElement
                     If (CType(tElement, IIfcProduct).Representation IsNot Nothing) Then
                         If TypeOf CType(tElement, IIfcProduct).Representation.Representations(0).Items(0) Is IIfcMappedItem Then
 
-                            Dim iFCCartesianPoint As IIfcCartesianPoint = CType(CType(tElement, IIfcProduct).Representation.Representations(0).Items(0), IIfcMappedItem).MappingTarget.LocalOrigin
-                            placementLocation = iFCCartesianPoint
+                            placementLocation = CType(CType(tElement, IIfcProduct).Representation.Representations(0).Items(0), IIfcMappedItem).MappingTarget.LocalOrigin
                         ElseIf TypeOf CType(tElement, IIfcProduct).Representation.Representations(0).Items(0) Is IIfcExtrudedAreaSolid Then
-                            Dim iFCPr2 As IIfcPlacement = CType(CType(tElement, IIfcProduct).Representation. _
+                            placementLocation = CType(CType(tElement, IIfcProduct).Representation. _
                                                                Representations(0).Items(0),  _
-                                                               IIfcExtrudedAreaSolid).Position
-
-                            Dim iFCCartesianPoint As IIfcCartesianPoint = iFCPr2.Location
-                            placementLocation = iFCCartesianPoint
+                                                               IIfcExtrudedAreaSolid).Position.Location
                         End If
 
 
@@ -148,7 +142,6 @@ Public Class IFCElement
         With CType(trelplacement.RelativePlacement, IIfcPlacement).Location
             temppos = New TORTERIOPoint(.X, .Y, .Z)
         End With
-        temppos = temppos
 
         If trelplacement.PlacementRelTo IsNot Nothing Then
 
@@ -302,10 +295,8 @@ Public Class IFCDoor
                                 ' about the vertical axis in radians; (0, 1) gives pi/2. Rotation
                                 ' stays 0 without a 3D axis placement or RefDirection.
                                 Dim rad As Double = Math.Atan2(refDirectionRatios(1), refDirectionRatios(0))
-                                Dim deg As Double = rad * (180 / Math.PI)
                                 monRotation = rad
                                 Rotation = rad
-                                If deg < 0 Then deg += 360
                             End If
                         End If
                     End If
