@@ -2,10 +2,8 @@ Imports TORTERIO.GeomKernel
 Imports Microsoft.VisualBasic
 Imports Xbim.Common
 Imports Xbim.Common.Geometry
-Imports Xbim.Ifc2x3.GeometricConstraintResource
 Imports Xbim.Ifc4.Interfaces
 Imports Xbim.Ifc4.MeasureResource
-Imports Xbim.IO
 Imports Xbim.ModelGeometry.Scene
 
 ''' <summary>
@@ -54,13 +52,13 @@ Public Class IFCElement
 
 
             'get the relative placement recursively
-            Dim pr As TORTERIOPoint = getRelativeplacement(CType(CType(tElement, IIfcProduct).ObjectPlacement, IIfcLocalPlacement).PlacementRelTo)
+            Dim pr As TORTERIOPoint = getRelativeplacement(CType(tElement.ObjectPlacement, IIfcLocalPlacement).PlacementRelTo)
             ' The element must be in the graph before its WorldMatrix can be read, so it is added
             ' on first use.
-            If Graph(CType(tElement, IIfcProduct)) Is Nothing Then
-                Graph.AddProduct(CType(tElement, IIfcProduct))
+            If Graph(tElement) Is Nothing Then
+                Graph.AddProduct(tElement)
             End If
-            Dim myWorldmatrix As XbimMatrix3D = Graph(CType(tElement, IIfcProduct)).WorldMatrix()
+            Dim myWorldmatrix As XbimMatrix3D = Graph(tElement).WorldMatrix()
 
 
             If referencingLocation IsNot Nothing Then
@@ -69,18 +67,18 @@ Public Class IFCElement
                 Dim worldPoint As XbimPoint3D = myWorldmatrix.Transform(New XbimPoint3D(referencingLocation.X, referencingLocation.Y, referencingLocation.Z))
                 pos = New TORTERIOPoint(worldPoint.X, worldPoint.Y, worldPoint.Z)
             Else
-                Dim placementLocation As IIfcCartesianPoint = CType(CType(CType(tElement, IIfcProduct).ObjectPlacement, IIfcLocalPlacement). _
+                Dim placementLocation As IIfcCartesianPoint = CType(CType(tElement.ObjectPlacement, IIfcLocalPlacement). _
                     RelativePlacement, IIfcPlacement).Location
 
 
                 If placementLocation.X = 0 AndAlso placementLocation.Y = 0 Then
                     'Origin is 0
-                    If (CType(tElement, IIfcProduct).Representation IsNot Nothing) Then
-                        If TypeOf CType(tElement, IIfcProduct).Representation.Representations(0).Items(0) Is IIfcMappedItem Then
+                    If (tElement.Representation IsNot Nothing) Then
+                        If TypeOf tElement.Representation.Representations(0).Items(0) Is IIfcMappedItem Then
 
-                            placementLocation = CType(CType(tElement, IIfcProduct).Representation.Representations(0).Items(0), IIfcMappedItem).MappingTarget.LocalOrigin
-                        ElseIf TypeOf CType(tElement, IIfcProduct).Representation.Representations(0).Items(0) Is IIfcExtrudedAreaSolid Then
-                            placementLocation = CType(CType(tElement, IIfcProduct).Representation. _
+                            placementLocation = CType(tElement.Representation.Representations(0).Items(0), IIfcMappedItem).MappingTarget.LocalOrigin
+                        ElseIf TypeOf tElement.Representation.Representations(0).Items(0) Is IIfcExtrudedAreaSolid Then
+                            placementLocation = CType(tElement.Representation. _
                                                                Representations(0).Items(0),  _
                                                                IIfcExtrudedAreaSolid).Position.Location
                         End If
@@ -109,19 +107,19 @@ Public Class IFCElement
 
         If success Then
 
-            Storey = CType(Floor, IIfcRoot).Name.Value
-            GlobalID = CType(tElement, IIfcRoot).GlobalId
-            IFCID = CType(tElement, IIfcRoot).GlobalId
+            Storey = Floor.Name.Value
+            GlobalID = tElement.GlobalId
+            IFCID = tElement.GlobalId
             IFCType = tElement.GetType()
 
             Position = pos
 
             Properties = mIFCFunctions.GetPropertiesFromElement(tElement)
             If pDrawRepresentationLines Then
-                If CType(tElement, IIfcProduct).Representation IsNot Nothing Then
+                If tElement.Representation IsNot Nothing Then
                     ' Lines gets one entry per representation, and each entry is built from the
                     ' whole element.
-                    For Each Allrepresentation In CType(tElement, IIfcProduct).Representation.Representations
+                    For Each Allrepresentation In tElement.Representation.Representations
 
                         Lines.Add(mIFCFunctions.Get_Points_From_NonSpace(Graph, tElement, Floor))
 
@@ -172,7 +170,7 @@ Public Class IFCWindow
     Public Property Properties As New List(Of TORTERIO.IFC2.IFCProperty)
 
     Public Sub New(Graph As TransformGraph, ByVal tWindow As IIfcWindow, ByVal Floor As IIfcBuildingStorey)
-        Name = CType(tWindow, IIfcRoot).Name.Value
+        Name = tWindow.Name.Value
         Dim tpoints As TORTERIOPointList = Get_Points_From_NonSpace(Graph, tWindow, Floor)
         Me.Coordinates = New TORTERIOPolygon(tpoints)
     End Sub
@@ -199,12 +197,12 @@ Public Class IFCSpace
     Public Property Storey As String
     Public Sub New(ByVal tifcspace As IIfcSpace, Graph As TransformGraph, ByVal tSpace As IIfcSpace, ByVal Floor As IIfcBuildingStorey)
 
-        Me.Name = CType(tSpace, IIfcRoot).Name.Value
+        Me.Name = tSpace.Name.Value
         Me.Description = tSpace.LongName.ToString()
         Coordinates = Get_Points_From_Space(Graph, tSpace, Floor)
         Properties = GetPropertiesFromSpace(tSpace)
         Me.GlobalID = tSpace.GlobalId
-        Me.Storey = CType(Floor, IIfcRoot).Name.Value
+        Me.Storey = Floor.Name.Value
 
 
     End Sub
@@ -242,7 +240,7 @@ Public Class IFCDoor
 
     Public Sub New(Graph As TransformGraph, ByVal tDoor As IIfcDoor, ByVal Floor As IIfcBuildingStorey, context As Xbim3DModelContext)
 
-        Name = CType(tDoor, IIfcRoot).Name.ToString
+        Name = tDoor.Name.ToString
 
         If tDoor.GlobalId.ToString() = "3KUcTuMpv5g8_AiBZ$6zlv" Then
             Debug.Print("")
@@ -343,7 +341,7 @@ Public Class IFCDoor
         Properties.Add(oHProperty)
         Properties.Add(oWProperty)
 
-        IFCID = CType(tDoor, IIfcRoot).GlobalId
+        IFCID = tDoor.GlobalId
 
     End Sub
 
